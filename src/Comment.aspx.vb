@@ -1,0 +1,157 @@
+Imports System.Web.UI
+Imports POSMySQL.POSControl
+Imports System.Data
+Imports System.Drawing
+Imports Microsoft.Data.Odbc
+Imports SYNClass
+Imports System.Web.UI.WebControls
+
+Public Class Comment
+    Inherits System.Web.UI.Page
+
+#Region " Web Form Designer Generated Code "
+
+    'This call is required by the Web Form Designer.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+    Protected WithEvents Panel1 As System.Web.UI.WebControls.Panel
+    Protected WithEvents Label1 As System.Web.UI.WebControls.Label
+    Protected WithEvents TextBox1 As System.Web.UI.WebControls.TextBox
+    Protected WithEvents DataGrid1 As System.Web.UI.WebControls.DataGrid
+    Protected WithEvents btnInsert As System.Web.UI.WebControls.Button
+    Protected WithEvents txtComment As System.Web.UI.WebControls.TextBox
+
+    'NOTE: The following placeholder declaration is required by the Web Form Designer.
+    'Do not delete or move it.
+    Private designerPlaceholderDeclaration As System.Object
+
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
+#End Region
+    Private oConn As New OdbcConnection
+    Private oMyConn As New CDBUtil
+
+    Private getUsr As New ClassWeb
+    Private getPageText As New DefaultText
+    Private textTable As New DataTable
+    Private dt As New DataTable
+    Private pStrSQL As String
+    Private i As Integer
+#Region "DisplayAlert"
+    Public Sub DisplayAlert(ByVal message As String)
+        RegisterClientScriptBlock(System.Guid.NewGuid().ToString(), "<script language=""JavaScript"">" & GetAlertScript(message) & "</script>")
+    End Sub
+    Public Function GetAlertScript(ByVal message As String) As String
+        Return "alert('" + message.Replace("'", "\'") + "');"
+    End Function
+#End Region
+
+    Private Function EscapeSql(ByVal value As Object) As String
+        Dim text As String = CStr(value)
+        If text Is Nothing Then Return ""
+        Return text.Replace("\", "\\").Replace("'", "''")
+    End Function
+
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Dim dtliststaff As New DataTable
+        Dim drinsertstaffid As DataRow
+        Dim tStrSQL As String
+        Dim tmp As String
+        Dim oTrans As OdbcTransaction
+
+
+        dtliststaff.Columns.Add(New DataColumn("Comment", Type.GetType("System.String")))
+
+        oConn = oMyConn.EstablishConnection
+
+        textTable = getPageText.GetText(115, Session("LangID"), oConn)
+
+        btnInsert.Text = textTable.Rows(1).Item("TextParamValue")
+
+        Label1.Text = textTable.Rows(12).Item("TextParamValue")
+
+        DataGrid1.Columns(0).HeaderText = textTable.Rows(12).Item("TextParamValue")
+
+        If Not tmp = "" Then
+            tmp = "&H" & Mid(tmp, 2)
+            DataGrid1.HeaderStyle.BackColor = Color.FromArgb(tmp)
+        End If
+
+        ViewState("AppointmentID") = Request.QueryString("AppointmentID")
+
+        pStrSQL = "Select Comment,DATE_FORMAT(CommentDate,'%d %b %Y %r') as CommentDate From MemberComment Where AppointmentID = '" & EscapeSql(ViewState("AppointmentID")) & "'"
+
+        Try
+            dt = ClassWeb.ListDataMember(pStrSQL, oConn)
+
+            dtliststaff.Clear()
+
+            For i = 0 To dt.Rows.Count - 1
+                drinsertstaffid = dtliststaff.NewRow
+
+                drinsertstaffid.Item("Comment") = textTable.Rows(27).Item("TextParamValue") & i & "<BR>" & Server.HtmlEncode(Convert.ToString(dt.Rows(i).Item("Comment"))) & "<BR>" & dt.Rows(i).Item("CommentDate")
+                dtliststaff.Rows.Add(drinsertstaffid)
+            Next
+            DataGrid1.DataSource = dtliststaff
+            DataGrid1.DataBind()
+
+        Catch ex As Exception
+            DisplayAlert(ex.Message.ToString)
+
+        End Try
+
+    End Sub
+
+    Private Sub btnInsert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnInsert.Click
+        Dim oTrans As OdbcTransaction
+        Dim drinsertstaffid As DataRow
+        Dim dtliststaff As New DataTable
+        Dim Getson As Integer
+
+        oTrans = oConn.BeginTransaction(IsolationLevel.Serializable)
+        If Trim(txtComment.Text) = "" Then
+            DisplayAlert(textTable.Rows(18).Item("TextParamValue"))
+            Exit Sub
+        Else
+            pStrSQL = "Insert INTO MemberComment (AppointmentID,Comment,CommentDate,InputBy) VALUES ('" & EscapeSql(ViewState("AppointmentID")) & "','" & EscapeSql(Trim(txtComment.Text)) & "',NOW(),'" & Session("StaffID") & "')"
+        End If
+
+        Try
+
+
+            Getson = ClassWeb.InsertDataMember(pStrSQL, oConn, oTrans)
+            oTrans.Commit()
+
+            pStrSQL = "Select Comment,DATE_FORMAT(CommentDate,'%d %b %Y') as CommentDate From MemberComment Where AppointmentID = '" & EscapeSql(ViewState("AppointmentID")) & "'"
+
+
+            dt = ClassWeb.ListDataMember(pStrSQL, oConn)
+            dtliststaff.Columns.Add(New DataColumn("Comment", Type.GetType("System.String")))
+
+            For i = 0 To dt.Rows.Count - 1
+                drinsertstaffid = dtliststaff.NewRow
+
+                drinsertstaffid.Item("Comment") = textTable.Rows(27).Item("TextParamValue") & i & "<BR>" & Server.HtmlEncode(Convert.ToString(dt.Rows(i).Item("Comment"))) & "<BR>" & dt.Rows(i).Item("CommentDate")
+                dtliststaff.Rows.Add(drinsertstaffid)
+            Next
+            DataGrid1.DataSource = dtliststaff
+            DataGrid1.DataBind()
+
+
+            DisplayAlert(textTable.Rows(18).Item("TextParamValue"))
+
+        Catch ex As Exception
+            DisplayAlert(ex.Message.ToString)
+            oTrans.Rollback()
+        Finally
+            oConn.Close()
+        End Try
+
+    End Sub
+
+End Class

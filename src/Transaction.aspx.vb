@@ -1,0 +1,177 @@
+Imports System.Drawing
+Imports System.Web.UI.WebControls
+Imports SYNClass
+Imports POSMySQL.POSControl
+
+Public Class Transaction
+    Inherits System.Web.UI.Page
+    Protected WithEvents Label1 As System.Web.UI.WebControls.Label
+    Protected WithEvents DataGrid1 As System.Web.UI.WebControls.DataGrid
+    Dim oConn As New Microsoft.Data.Odbc.OdbcConnection
+    Dim oMyConn As New POSMySQL.POSControl.CDBUtil
+    Dim getUsr As New SYNClass.ClassWeb
+    Dim getPageText As New POSMySQL.POSControl.DefaultText
+    Dim textTable As New DataTable
+
+#Region " Web Form Designer Generated Code "
+
+    'This call is required by the Web Form Designer.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+    Private designerPlaceholderDeclaration As System.Object
+
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
+#End Region
+    Sub DisplayAlert(ByVal message As String)
+        RegisterClientScriptBlock(Guid.NewGuid.ToString, "<script language=""JavaScript"">" & GetAlertScript(message) & "</script>")
+    End Sub
+
+    Function GetAlertScript(ByVal message As String) As String
+        Return "alert('" & message.Replace("'", "\'") & "');"
+    End Function
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        oConn = oMyConn.EstablishConnection
+        textTable = getPageText.GetText(114, Session("LangID"), oConn)
+        DataGrid1.Columns(0).HeaderText = textTable.Rows(15)("TextParamValue")
+        DataGrid1.Columns(1).HeaderText = textTable.Rows(13)("TextParamValue")
+        DataGrid1.Columns(2).HeaderText = textTable.Rows(16)("TextParamValue")
+        Dim BGColor As String = GlobalParam.AdminBGColor
+        If BGColor <> "" Then
+            BGColor = "&H" & Mid(BGColor, 2)
+            DataGrid1.HeaderStyle.BackColor = Color.FromArgb(CInt(BGColor))
+        End If
+        myBindData()
+    End Sub
+
+    Sub myBindData()
+        Dim dtgetData As DataTable
+        Dim tmpDV As DataTable
+        Dim RowCnt As Integer
+        Dim strSQL As String
+        Dim strSQLPay As String
+        Dim usr As New SYNClass.ClassWeb
+        Dim SD, MD, AD, FD, LD, PD, VD As Double
+        Label1.Text = ClassWeb.GentCode(Request.QueryString("TransactionID"), Request.QueryString("ComputerID"), oConn)
+
+        Dim dr As DataRow
+        Dim ttprice, totalsale As Double
+        Dim totalamount As Integer
+
+        Dim transactionID As Long
+        Dim computerID As Long
+        Long.TryParse(Request.QueryString("TransactionID"), transactionID)
+        Long.TryParse(Request.QueryString("ComputerID"), computerID)
+
+        strSQL = "select DISTINCT pd.ProductName,FORMAT(ot.SalePrice,2) as SalePrice, FORMAT(od.Amount,0) as Amount,TotalRetailPrice, FORMAT(ot.MemberDiscount,2) as MemberDiscount,FORMAT(ot.StaffDiscount,2) as StaffDiscount,FORMAT(ot.CouponDiscount,2) as CouponDiscount,FORMAT(ot.OtherPercentDiscount,2) as OtherPercentDiscount,FORMAT(ot.EachProductOtherDiscount,2) as EachProductOtherDiscount,FORMAT(ot.VoucherDiscount,2) as VoucherDiscount,FORMAT(ot.PricePromotionDiscount,2) as PricePromotionDiscount from orderdetail od,OrderDiscountDetail ot,Products pd,PayDetail pt where od.productsettype <> -1 and (od.transactionid = " & transactionID & " And od.ComputerID = " & computerID & ") and od.TransactionID = ot.TransactionID and od.ComputerID = ot.ComputerID and od.ProductID = pd.ProductID and  od.TransactionID = pt.TransactionID and od.ComputerID = pt.ComputerID and od.orderdetailid = ot.orderdetailid"
+        strSQLPay = " select DISTINCT py.PayType,FORMAT(pt.Amount,2)as Amount,FORMAT(ot.OtherAmountDiscount,2)as OtherAmountDiscount from PayDetail pt,PayType py,OrderTransaction ot  where(pt.transactionid = " & transactionID & " And pt.ComputerID = " & computerID & ") and pt.PayTypeID = py.TypeID and pt.transactionid = ot.transactionid and pt.ComputerID = ot.ComputerID"
+
+        Try
+            dtgetData = ClassWeb.ListDataMember(strSQL, oConn)
+            tmpDV = ClassWeb.ListDataMember(strSQLPay, oConn)
+
+            Label1.Text = ClassWeb.GentCode(Request.QueryString("TransactionID"), Request.QueryString("ComputerID"), oConn)
+            MD = 0
+            VD = 0
+            SD = 0
+            AD = 0
+            FD = 0
+            PD = 0
+            LD = 0
+            For RowCnt = 0 To dtgetData.Rows.Count - 1
+                totalsale += dtgetData.Rows(RowCnt)("SalePrice")
+                ttprice += dtgetData.Rows(RowCnt)("TotalRetailPrice")
+                MD += CDbl(dtgetData.Rows(RowCnt)("MemberDiscount"))
+                VD += CDbl(dtgetData.Rows(RowCnt)("StaffDiscount"))
+                SD += CDbl(dtgetData.Rows(RowCnt)("CouponDiscount"))
+                AD += CDbl(dtgetData.Rows(RowCnt)("OtherPercentDiscount"))
+                FD += CDbl(dtgetData.Rows(RowCnt)("EachProductOtherDiscount"))
+                PD += CDbl(dtgetData.Rows(RowCnt)("VoucherDiscount"))
+                LD += CDbl(dtgetData.Rows(RowCnt)("PricePromotionDiscount"))
+                totalamount += CInt(dtgetData.Rows(RowCnt)("Amount"))
+
+            Next
+
+            dr = dtgetData.NewRow
+            dr("ProductName") = "<font color='#FF0000'>" & textTable.Rows(11)("TextParamValue") & "</font>"
+            dr("SalePrice") = Format(totalsale, "##,##0.00")
+            dr("Amount") = Format(totalamount, "##,##0")
+            dtgetData.Rows.Add(dr)
+
+            For RowCnt = 0 To tmpDV.Rows.Count - 1
+
+                dr = dtgetData.NewRow
+                dr("ProductName") = "<font color='#3300FF'>" & textTable.Rows(12)("TextParamValue") & " By  " & tmpDV.Rows(RowCnt)("PayType") & "</font>"
+                dr("SalePrice") = "<font color='#3300FF'>" & tmpDV.Rows(RowCnt)("Amount") & "</font>"
+                dtgetData.Rows.Add(dr)
+
+            Next
+
+            If MD = 0 Or SD = 0 Or VD = 0 Or FD = 0 Or PD = 0 Or LD = 0 Or AD = 0 Then
+
+                If MD <> 0 Then
+                    dr = dtgetData.NewRow
+                    dr("ProductName") = "MemberDiscount"
+                    dr("SalePrice") = Format(MD, "##,##0.00")
+                    dtgetData.Rows.Add(dr)
+                End If
+                If VD <> 0 Then
+                    dr = dtgetData.NewRow
+                    dr("ProductName") = "StaffDiscount"
+                    dr("SalePrice") = Format(VD, "##,##0.00")
+                    dtgetData.Rows.Add(dr)
+                End If
+                If SD <> 0 Then
+                    dr = dtgetData.NewRow
+                    dr("ProductName") = "CouponDiscount"
+                    dr("SalePrice") = Format(SD, "##,##0.00")
+                    dtgetData.Rows.Add(dr)
+                End If
+                If AD <> 0 Then
+                    dr = dtgetData.NewRow
+                    dr("ProductName") = "OtherPercentDiscount"
+                    dr("SalePrice") = Format(AD, "##,##0.00")
+                    dtgetData.Rows.Add(dr)
+                End If
+                If FD <> 0 Then
+                    dr = dtgetData.NewRow
+                    dr("ProductName") = "EachProductOtherDiscount"
+                    dr("SalePrice") = Format(FD, "##,##0.00")
+                    dtgetData.Rows.Add(dr)
+
+                End If
+                If PD <> 0 Then
+                    dr = dtgetData.NewRow
+                    dr("ProductName") = "VoucherDiscount"
+                    dr("SalePrice") = Format(PD, "##,##0.00")
+                    dtgetData.Rows.Add(dr)
+                End If
+                If LD <> 0 Then
+                    dr = dtgetData.NewRow
+                    dr("ProductName") = "PricePromotionDiscount"
+                    dr("SalePrice") = Format(LD, "##,##0.00")
+                    dtgetData.Rows.Add(dr)
+                End If
+
+            End If
+
+            DataGrid1.DataSource = dtgetData
+            DataGrid1.DataBind()
+
+
+        Catch ex As Exception
+            DisplayAlert(ex.Message.ToString)
+        End Try
+        oConn.Close()
+
+    End Sub
+    Sub pageDataGrid(ByVal source As Object, ByVal e As DataGridPageChangedEventArgs)
+        DataGrid1.CurrentPageIndex = e.NewPageIndex
+        myBindData()
+    End Sub
+End Class
