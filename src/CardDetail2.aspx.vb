@@ -1,4 +1,4 @@
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports SYNClass
 Imports POSMySQL.POSControl
 Imports System.Data.SqlClient
@@ -46,7 +46,7 @@ Public Class CardDetail2
     End Sub
 
 #End Region
-    Dim oConn As New Microsoft.Data.Odbc.OdbcConnection
+    Dim oConn As New System.Data.Odbc.OdbcConnection
 
     Dim oMyConn As New POSMySQL.POSControl.CDBUtil
 

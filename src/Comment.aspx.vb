@@ -2,7 +2,7 @@ Imports System.Web.UI
 Imports POSMySQL.POSControl
 Imports System.Data
 Imports System.Drawing
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports SYNClass
 Imports System.Web.UI.WebControls
 

@@ -1,5 +1,5 @@
 Imports SYNClass.ClassWeb
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports System.Threading
 Imports System.Globalization
 Imports System.Web.UI.WebControls

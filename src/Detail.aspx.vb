@@ -1,6 +1,6 @@
 Imports SYNClass.ClassWeb
 Imports POSMySQL.POSControl.DefaultText
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports POSMySQL.POSControl
 
 Public Class Detail
@@ -54,7 +54,7 @@ Public Class Detail
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         oConn = oMyConn.EstablishConnection
-        Dim color As String = AdminBGColor
+        Dim color As String = GlobalParam.AdminBGColor
         If color <> "" Then
             ' Turns "#RRGGBB" into a VB hex literal, e.g. "#336699" becomes "&H336699", which CInt
             ' reads as hexadecimal.

@@ -1,7 +1,7 @@
 Imports System.text
 Imports SYNClass
 Imports POSMySQL.POSControl
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 
 Public Class DetailVendor
     Inherits System.Web.UI.Page

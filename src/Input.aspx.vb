@@ -14,7 +14,7 @@ Imports Microsoft.VisualBasic.DateAndTime
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 #End Region
 
 Public Class input

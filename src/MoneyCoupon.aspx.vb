@@ -1,4 +1,4 @@
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports POSMySQL.POSControl
 Imports SYNClass
 Imports SYNClass.ClassWeb

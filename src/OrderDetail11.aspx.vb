@@ -1,4 +1,4 @@
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports SYNClass
 Imports POSMySQL.POSControl
 Imports System.Data.SqlClient
@@ -35,7 +35,7 @@ Public Class OrderDetail11
     End Sub
 
 #End Region
-    Dim oConn As New Microsoft.Data.Odbc.OdbcConnection
+    Dim oConn As New System.Data.Odbc.OdbcConnection
 
     Dim oMyConn As New POSMySQL.POSControl.CDBUtil
 

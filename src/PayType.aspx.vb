@@ -1,15 +1,15 @@
 Imports System.Data
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports System.Math
 Imports System
 Imports POSMySQL.POSControl
-Imports LanvoBex.ClassWeb
+Imports SYNClass.ClassWeb
 
 Public Class PayType
     Inherits System.Web.UI.Page
     Dim oConn As New OdbcConnection
     Dim oMyConn As New CDBUtil
-    Dim getUsr As New LanvoBex.ClassWeb
+    Dim getUsr As New SYNClass.ClassWeb
     Dim getPageText As New DefaultText
     Dim textTable As New DataTable
     Dim dt As DataTable

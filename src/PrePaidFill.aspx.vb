@@ -1,6 +1,6 @@
 Imports POSMySQL.POSControl
 Imports SYNClass.ClassWeb
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports System.Web.UI.WebControls
 
 Public Class PrePaidFill

@@ -1,7 +1,7 @@
 Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports System.Drawing
 Imports SYNClass
 Imports SYNClass.ClassWeb

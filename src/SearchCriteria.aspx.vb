@@ -1,6 +1,6 @@
 Imports System.Drawing
 Imports System.Web.UI.WebControls
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports SYNClass.ClassWeb
 Imports POSMySQL.POSControl
 
@@ -88,7 +88,7 @@ Public Class SearchCriteria
             txtSelectDate.Text = Today()
         End If
 
-        Dim mySupplierBGColor As String = AdminBGColor
+        Dim mySupplierBGColor As String = GlobalParam.AdminBGColor
         If mySupplierBGColor = "" Then
         Else
             mySupplierBGColor = "&H" & Mid(mySupplierBGColor, 2)

@@ -1,6 +1,6 @@
 Imports System.Drawing
 Imports System.Web.UI.WebControls
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports POSMySQL.POSControl
 
 ''' <summary>

@@ -1,5 +1,5 @@
 #Region "Import Class"
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports POSMySQL.POSControl
 Imports SYNClass
 #End Region 

@@ -1,5 +1,5 @@
 Imports System.Drawing
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports POSMySQL.POSControl
 Imports SYNClass
 Imports SYNClass.ClassWeb

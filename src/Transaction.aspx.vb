@@ -7,7 +7,7 @@ Public Class Transaction
     Inherits System.Web.UI.Page
     Protected WithEvents Label1 As System.Web.UI.WebControls.Label
     Protected WithEvents DataGrid1 As System.Web.UI.WebControls.DataGrid
-    Dim oConn As New Microsoft.Data.Odbc.OdbcConnection
+    Dim oConn As New System.Data.Odbc.OdbcConnection
     Dim oMyConn As New POSMySQL.POSControl.CDBUtil
     Dim getUsr As New SYNClass.ClassWeb
     Dim getPageText As New POSMySQL.POSControl.DefaultText

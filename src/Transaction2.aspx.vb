@@ -1,4 +1,4 @@
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports System
 Imports System.Web.UI
 Imports System.Web.UI.WebControls

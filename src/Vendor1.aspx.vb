@@ -1,8 +1,8 @@
 Imports System.Drawing
 Imports System.Web.UI.WebControls
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports POSMySQL.POSControl
-Imports MELRONOClass
+Imports SYNClass
 
 ''' <summary>
 ''' This report page lists vendor purchase documents (type 2) with each one's referenced type 1

@@ -7,7 +7,7 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports System.Web.UI.HtmlControls
 Imports SYNClass
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports POSMySQL.POSControl
 Public Class Void
     Inherits Page

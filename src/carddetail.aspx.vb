@@ -1,4 +1,4 @@
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports System.Web.UI.HtmlControls
 Imports POSMySQL.POSControl
 Imports SYNClass

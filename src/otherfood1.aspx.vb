@@ -1,6 +1,6 @@
 Imports System.Data
 Imports System.Data.OleDb
-Imports Microsoft.Data.Odbc
+Imports System.Data.Odbc
 Imports System.Web.UI.WebControls
 Imports System.Drawing
 Imports POSMySQL.POSControl

@@ -1,7 +1,7 @@
 Imports POSMySQL.POSControl
-Imports LanvoBex
-Imports LanvoBex.ClassWeb
-Imports Microsoft.Data.Odbc
+Imports SYNClass
+Imports SYNClass.ClassWeb
+Imports System.Data.Odbc
 Imports System.Data
 Imports System.Data.SqlClient
 Imports System.Drawing.Color
