@@ -60,6 +60,10 @@ Public Class GlobalParam
 
     Sub Session_Start(ByVal sender As Object, ByVal e As EventArgs)
         ' Fires when the session is started
+        ' Stand-in for the back office's sign-in, which is not part of this site: the language and
+        ' the staff member come from web.config.
+        Session("LangID") = CInt(System.Configuration.ConfigurationManager.AppSettings("LangID"))
+        Session("StaffID") = CInt(System.Configuration.ConfigurationManager.AppSettings("StaffID"))
     End Sub
 
     Sub Application_BeginRequest(ByVal sender As Object, ByVal e As EventArgs)

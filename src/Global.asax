@@ -1,0 +1,1 @@
+<%@ Application Inherits="Reports.GlobalParam" Language="C#" %>
