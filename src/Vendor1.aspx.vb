@@ -203,7 +203,7 @@ Public Class Vendor1
         Dim pStrVendor, pStrProdLevel As String
         ' Vendor IDs are added to pParams before product level IDs, matching the order of the "?"
         ' markers. ODBC binds them by position, so this order must not change.
-        Dim pStrList1 As String = "Select DISTINCT vd.VendorID,vd.VendorName,pl.ProductLevelName,dt.DocumentTypeHeader,doc.DocumentMonth,doc.DocumentYear, doc.DocumentNumber,DATE_FORMAT(doc.DocumentDate,'%d %b %Y')as DocumentDate, FORMAT(SUM(((dd.ProductAmount*dd.ProductPricePerUnit)-dd.ProductDiscount)),2) as Price, pt.YearSetting,doc.DocumentIDRef From ProductLevel pl,Document doc,ProductLevel pd,Vendors vd,DocDetail dd, DocumentType dt,Property pt,VendorGroup vg Where pl.IsInv = 1 and doc.DocumentTypeID = 2"
+        Dim pStrList1 As String = "Select DISTINCT vd.VendorID,vd.VendorName,pl.ProductLevelName,dt.DocumentTypeHeader,doc.DocumentMonth,doc.DocumentYear, doc.DocumentNumber,DATE_FORMAT(doc.DocumentDate,'%d %b %Y')as DocumentDate, FORMAT(SUM(((dd.ProductAmount*dd.ProductPricePerUnit)-dd.ProductDiscount)),2) as Price, pt.YearSetting,doc.DocumentIDRef From ProductLevel pl,Document doc,Vendors vd,DocDetail dd, DocumentType dt,Property pt,VendorGroup vg Where pl.IsInv = 1 and doc.DocumentTypeID = 2"
         pParams = New System.Collections.ArrayList
         ' A SelectedIndex of -1 means nothing is selected in that list, and its filter is then
         ' left out of the query.
@@ -389,7 +389,7 @@ Public Class Vendor1
                         DocNoIn = "Select dt.DocumentTypeHeader,doc.DocumentMonth, doc.DocumentYear, doc.DocumentNumber, DATE_FORMAT(doc.DocumentDate,'%d %b %Y')as DocumentDate From Document doc,DocumentType dt Where(doc.DocumentTypeID = 1 And doc.DocumentID = " & dt.Rows(i)("DocumentIDRef") & " and dt.LangID = 1) and doc.DocumentTypeID = dt.DocumentTypeID"
                         dt1 = ClassWeb.ListDataMember(DocNoIn, oConn)
 
-                        dr("ReceiptNo") = ClassWeb.GetReceiptHeader(dt.Rows(i)("DocumentTypeHeader"), dt.Rows(i)("DocumentYear"), dt.Rows(i)("DocumentMonth"), dt.Rows(i)("DocumentNumber")) + "<br><li>" + ClassWeb.GetReceiptHeader(dt1.Rows(0)("DocumentTypeHeader"), dt1.Rows(0)("DocumentYear") + 543, dt1.Rows(0)("DocumentMonth"), dt1.Rows(0)("DocumentNumber")) + "</li>"
+                        dr("ReceiptNo") = ClassWeb.GetReceiptHeader(dt.Rows(i)("DocumentTypeHeader"), dt.Rows(i)("DocumentYear"), dt.Rows(i)("DocumentMonth"), dt.Rows(i)("DocumentNumber")) + "<br><li>" + ClassWeb.GetReceiptHeader(dt1.Rows(0)("DocumentTypeHeader"), dt1.Rows(0)("DocumentYear"), dt1.Rows(0)("DocumentMonth"), dt1.Rows(0)("DocumentNumber")) + "</li>"
 
                         dr("VendorName") = dt.Rows(i)("VendorName")
                         dr("ProductLevelName") = dt.Rows(i)("ProductLevelName")
