@@ -108,8 +108,8 @@ Public Class CardDetail2
             SQLSTR1 = "Select DISTINCT pf.CardNo,CONCAT(m.MemberFirstName,m.MemberLastName) as memberName, CurrentAmountMoney,amount,DATE_FORMAT(HistoryDateTime,'%d %b %Y')as HistoryDateTime,Transactionid,DATE_FORMAT(ExpireDate,'%d %b %Y')as ExpireDate,Computerid,  ph.Staffid,CONCAT(st.StaffFirstName, ' ', st.StaffLastName) as StaffName,  CONCAT(m.MemberFirstName,' ',m.MemberLastName) as mName From PrepaidCardInfo pf, Members m, PrepaidCardHistory ph, Staffs st, Provinces pr  Where(pf.Deleted = 0 And pf.PayTypeID = 9 And pf.MemberID <> 0) and m.MemberID = '" & Replace(Replace(MemberID, "\", "\\"), "'", "''") & "' and pf.CardID = " & ToSqlNumber(CardID) & " AND pf.MemberID = m.MemberID   and pf.CardID = ph.CardID  and pf.PayTypeID = ph.PayTypeID  and ph.Staffid = st.Staffid"
         Else
             ' ExpireDate comes back as '' rather than NULL here, so the expiry label shows blank
-            ' instead of "No Expire". HistoryDateTime is left unformatted in this query.
-            SQLSTR1 = "Select DISTINCT pf.CardNo,CurrentAmountMoney,amount,HistoryDateTime,Transactionid, '' as ExpireDate,Computerid,  ph.Staffid, '' as StaffName,'Non Member' as mName  From PrepaidCardInfo pf, Members m, PrepaidCardHistory ph, Staffs st, Provinces pr Where(pf.Deleted = 0 And pf.PayTypeID = 9 And pf.MemberID <> 0) and pr.LangID = 2 and pf.CardID = " & ToSqlNumber(CardID) & " and pf.CardID = ph.CardID  and pf.PayTypeID = ph.PayTypeID  and ph.Staffid = st.Staffid"
+            ' instead of "No Expire".
+            SQLSTR1 = "Select DISTINCT pf.CardNo,CurrentAmountMoney,amount,DATE_FORMAT(HistoryDateTime,'%d %b %Y')as HistoryDateTime,Transactionid, '' as ExpireDate,Computerid,  ph.Staffid, '' as StaffName,'Non Member' as mName  From PrepaidCardInfo pf, Members m, PrepaidCardHistory ph, Staffs st, Provinces pr Where(pf.Deleted = 0 And pf.PayTypeID = 9 And pf.MemberID <> 0) and pr.LangID = 2 and pf.CardID = " & ToSqlNumber(CardID) & " and pf.CardID = ph.CardID  and pf.PayTypeID = ph.PayTypeID  and ph.Staffid = st.Staffid"
         End If
 
         Try

@@ -78,8 +78,7 @@ Public Class CardDetail
         Dim strSQL As String
         ' MemberID "xxx" picks the non-member query. It fills mName with "Non Member" and leaves
         ' ExpireDate and StaffName as empty strings. An empty ExpireDate is not DBNull, so the
-        ' label shows blank rather than "No Expire". HistoryDateTime is not formatted in that
-        ' branch.
+        ' label shows blank rather than "No Expire".
         If MemberID <> "xxx" Then
             ' DISTINCT collapses the repeats produced by tables listed here with no join
             ' condition, such as Provinces.
@@ -90,7 +89,7 @@ Public Class CardDetail
                     "Where(pf.Deleted = 0 And pf.MemberID <> 0) and m.MemberID = '" & safeMemberID & "' and pf.CardID = " & safeCardID & ""
             strSQL += " AND pf.MemberID = m.MemberID   and pf.CardID = ph.CardID  and ph.Staffid = st.Staffid"
         Else
-            strSQL = "Select DISTINCT CurrentAmountMoney,amount,HistoryDateTime,Transactionid, '' as ExpireDate,Computerid,  " & _
+            strSQL = "Select DISTINCT CurrentAmountMoney,amount,DATE_FORMAT(HistoryDateTime,'%d %b %Y')as HistoryDateTime,Transactionid, '' as ExpireDate,Computerid,  " & _
                 "ph.Staffid, '' as StaffName,'Non Member' as mName  From SmartCardInfo pf, Members m, SmartCardHistory ph, " & _
                 "Staffs st, Provinces pr Where(pf.Deleted = 0 And pf.MemberID <> 0) and pr.LangID = 2 and pf.CardID = " & safeCardID & ""
             strSQL += " and pf.CardID = ph.CardID and ph.Staffid = st.Staffid"

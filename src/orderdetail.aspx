@@ -1,0 +1,18 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="Reports.OrderDetail" %>
+<html>
+<head><title>Smart card sale</title></head>
+<body>
+<form id="Form1" method="post" runat="server">
+<asp:Label id="Label1" runat="server" Font-Bold="True" /><br />
+<asp:Label id="Label2" runat="server" />
+<asp:DataGrid id="DataGrid1" runat="server" AutoGenerateColumns="False" AllowPaging="True" PageSize="50"
+  OnPageIndexChanged="pageDataGrid" HeaderStyle-ForeColor="White">
+<Columns>
+<asp:BoundColumn DataField="productname" />
+<asp:BoundColumn DataField="amount" ItemStyle-HorizontalAlign="Right" />
+<asp:BoundColumn DataField="SalePrice" ItemStyle-HorizontalAlign="Right" />
+</Columns>
+</asp:DataGrid>
+</form>
+</body>
+</html>
