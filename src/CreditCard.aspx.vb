@@ -35,7 +35,7 @@ Public Class CreditCard
     Dim DateSelectEnd As String
     Dim dt As DataTable
     Dim mySelectData As Double
-    Dim getUsr As SYNClass.ClassWeb
+    Dim getUsr As New SYNClass.ClassWeb
     Dim oConn As New OdbcConnection
     Dim oMyConn As New POSMySQL.POSControl.CDBUtil
     Dim getPageText As New POSMySQL.POSControl.DefaultText
@@ -199,6 +199,7 @@ Public Class CreditCard
             Thread.CurrentThread.CurrentCulture = New CultureInfo("en-us")
             For i = 0 To dt.Rows.Count - 1
                 CCTotal = CCTotal + dt.Rows(i).Item("Amount")
+                If pDataGrid Is DataGrid2 Then dt.Rows(i).Item("bankname") = getUsr.getAHrefPopUp(dt.Rows(i).Item("bankname"), "reportBankDetail.aspx?CreditCardType=" & Server.UrlEncode(dt.Rows(i).Item("CreditCardType")) & "&BankName=" & Server.UrlEncode(dt.Rows(i).Item("bankname")), 450, 400)
             Next
             ' The total row is added after the loop, so it is never counted in its own sum. With
             ' paging, it shows only on the last page.
