@@ -156,6 +156,11 @@ Public Class SearchCriteria
 #Region "Select Shop"
     Public Sub SelectShop(ByVal sender As Object, ByVal e As System.EventArgs)
         Label1.Text = DropDownList1.SelectedValue.ToString
+        mBindDropDownList2()
+        mBinDropDownList3()
+        mBinDropDownList4()
+        mBinDropDownList5()
+        mBinDropDownList6()
     End Sub
 
     Public Sub mBindDropDownList1()
@@ -371,7 +376,7 @@ Public Class SearchCriteria
         Dim mySQL As String = "Select ProductName,SUM(od.Amount)as Amount,SUM(odd.salePrice)as salePrice,SUM(ot.OtherAmountDiscount)as OtherAmountDiscount From OrderDetail od,OrderTransaction ot,Products pd,OrderDiscountDetail odd, ProductDept pt,ProductGroup pg " & _
                               "Where (!(ot.Deleted = 1 && od.Deleted = 1 && pt.Deleted = 1 && pg.Deleted = 1 && pd.Deleted = 1) " & _
                                 "&& ot.ShopID = " & SqlNumber(DropDownList1.SelectedValue.ToString) & _
-                                " && od.OrderStatusID = 1 && ot.TransactionStatusID = 2 && ot.ShopID = 2)" & _
+                                " && od.OrderStatusID = 1 && ot.TransactionStatusID = 2)" & _
                                 " && pg.ProductLevelID = ot.ShopID" & _
                                 " && od.ComputerID = ot.ComputerID && od.ComputerID =  odd.ComputerID && odd.ComputerID = ot.ComputerID && od.orderDetailID = odd.orderDetailID && pt.ProductGroupID = pg.ProductGroupID && pd.ProductDeptID = pt.ProductDeptID && od.ProductID = odd.FoodID && od.ProductID = pd.ProductID "
         Dim strGroupBy As String = " && od.TransactionID = ot.TransactionID && od.TransactionID = odd.TransactionID && ot.TransactionID = odd.TransactionID Group By od.ProductID"
@@ -384,7 +389,7 @@ Public Class SearchCriteria
         Dim myTotalAmount As Double = 0
         Dim myTotalAmount1 As Double
         Dim mySQL As String
-        If ChkData = "xxx" Then
+        If Me.ViewState("myStrSQL") = "xxx" Then
             DisplayAlert("Error")
             Exit Sub
         End If

@@ -169,9 +169,9 @@ Public Class SessionReports
         dt1.Columns.Add(New DataColumn("Amount", Type.GetType("System.String")))
         dt1.Columns.Add(New DataColumn("TotalPrice", Type.GetType("System.String")))
 
-        ' This gives one row per session for the date. Row i is read with the same index as the
-        ' session list, so both queries must list sessions in the same order.
-        Dim strCmdy As String = "Select SUM(ot.OtherAmountDiscount)as OtherAmountDiscount From Session ss,Ordertransaction ot Where ss.SessionID = ot.SessionID And ss.ComputerID = ot.CloseComputerID " & ChkDate() & " Group By ss.SessionDate,ss.SessionID"
+        ' This gives one row per session of the shop for the date. Row i is read with the same index
+        ' as the session list, so both queries must list sessions in the same order.
+        Dim strCmdy As String = "Select SUM(ot.OtherAmountDiscount)as OtherAmountDiscount From Session ss,Ordertransaction ot Where ss.SessionID = ot.SessionID And ss.ComputerID = ot.CloseComputerID " & ChkDate() & ChkDropDownList() & " Group By ss.SessionDate,ss.SessionID"
         Try
             dt = SYNClass.ClassWeb.ListDataMember(strCmdT, oConn)
             ' Binding the empty result clears any report left in the grid from an earlier request.
@@ -284,7 +284,7 @@ Public Class SessionReports
 
 
                             MemberDiscount1 = MemberDiscount1 + dt01.Rows(k)("MemberDiscount")
-                            StaffDiscount1 = dt01.Rows(k)("StaffDiscount")
+                            StaffDiscount1 = StaffDiscount1 + dt01.Rows(k)("StaffDiscount")
                             CouponDiscount1 = dt01.Rows(k)("CouponDiscount")
                             OtherPercentDiscount1 = dt01.Rows(k)("OtherPercentDiscount")
                             VoucherDiscount1 = dt01.Rows(k)("VoucherDiscount")
@@ -309,11 +309,11 @@ Public Class SessionReports
                 VoucherDiscount1 = VoucherDiscount1
                 PricePromotionDiscount1 = PricePromotionDiscount1
                 EachProductOtherDiscount1 = EachProductOtherDiscount1
-                If Not (dt02.Rows(i)("ServiceCharge") = 0) Then
+                If Not (dt02.Rows(0)("ServiceCharge") = 0) Then
                     ' Net is gross minus every discount and the other-amount discount, plus the
                     ' service charge rounded by CInt. For example, 35.00 - 3.00 - 2.00 + 5 gives
                     ' 35.00.
-                    NetValue = dSumTotalPrice - MoneySum - AmountSum2 - StaffDiscount1 - CouponDiscount1 - OtherPercentDiscount1 - VoucherDiscount1 - PricePromotionDiscount1 - EachProductOtherDiscount1 + CInt(dt02.Rows(i)("ServiceCharge"))
+                    NetValue = dSumTotalPrice - MoneySum - AmountSum2 - StaffDiscount1 - CouponDiscount1 - OtherPercentDiscount1 - VoucherDiscount1 - PricePromotionDiscount1 - EachProductOtherDiscount1 + CInt(dt02.Rows(0)("ServiceCharge"))
                 Else
                     NetValue = dSumTotalPrice - MoneySum - AmountSum2 - StaffDiscount1 - CouponDiscount1 - OtherPercentDiscount1 - VoucherDiscount1 - PricePromotionDiscount1 - EachProductOtherDiscount1
                 End If
@@ -382,10 +382,10 @@ Public Class SessionReports
                     dt1.Rows.Add(dr1)
                 End If
 
-                If Not (dt02.Rows(i)("ServiceCharge") = 0) Then
+                If Not (dt02.Rows(0)("ServiceCharge") = 0) Then
                     dr1 = dt1.NewRow
                     dr1("ProductGroupName") = "Severice Change"
-                    dr1("TotalPrice") = Format(CInt(dt02.Rows(i)("ServiceCharge")), "##,##0.00")
+                    dr1("TotalPrice") = Format(CInt(dt02.Rows(0)("ServiceCharge")), "##,##0.00")
                     dt1.Rows.Add(dr1)
                 End If
 

@@ -203,6 +203,7 @@ Public Class OtherFood1
         hdSQL = "Select pl.ProductLevelName,od.OtherFoodName, FORMAT(od.Amount,0)as Amount, FORMAT(od.Price,2)as Price,DATE_FORMAT(ot.SaleDate,'%d %b %Y')as SaleDate1,Concat(OpenS.StaffFirstName,' ',OpenS.StaffLastName)as StaffName From OrderDetail od, OrderTransaction ot, Staffs OpenS,ProductLevel pl Where(Not (ProductLevelID = 1) And od.ProductID = 0 And od.OrderStatusID = 1 And ot.TransactionStatusID = 2) And pl.IsShop = 1 And pl.Deleted = 0 And ot.ShopID = pl.ProductLevelID AND ot.ComputerID = od.ComputerID And od.OrderStaffID = OpenS.StaffID"
         order = " AND ot.TransactionID = od.TransactionID Order by SaleDate, OpenTime, OtherFoodName ASC;"
         If RadioButton1.Checked = True Then
+            If ChkDatePanel1() = "xxx" Then DisplayAlert(textTable.Rows(13)("TextParamValue")) : Exit Sub
             sql = hdSQL & ChkDataPanel1() & order
         Else
             If ChkDataPanel2() = "xxx" Then
