@@ -121,7 +121,7 @@ Public Class input
             DataGrid2.FooterStyle.BackColor = Color.FromArgb(CInt(pStrBGColor))
         End If
 
-        If Request.QueryString("MemberID") <> "" Then
+        If Not IsPostBack And Request.QueryString("MemberID") <> "" Then
             mBindDataQueryString()
         End If
 
@@ -170,7 +170,7 @@ Public Class input
     End Sub
 
     Private Sub btnSearch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSearch.Click
-        pStrSQL = "Select MemberCode,MemberFirstName,MemberLastName,Concat(MemberFirstName,' ',MemberLastName)as MemberName,MemberTelephone,Concat('<A HREF=\'Input.aspx\?MemberID=',MemberID,'\'>')as Link From Members Where Deleted = 0 " & ChkData()
+        pStrSQL = "Select MemberID,MemberCode,MemberFirstName,MemberLastName,Concat(MemberFirstName,' ',MemberLastName)as MemberName,MemberTelephone,Concat('<A HREF=\'Input.aspx\?MemberID=',MemberID,'\'>')as Link From Members Where Deleted = 0 " & ChkData()
         Try
             dt = ClassWeb.ListDataMember(pStrSQL, oConn)
             AddMemberLinkText(dt)
@@ -199,6 +199,7 @@ Public Class input
                 Else
                     txtTel.Text = dt.Rows(0)("MemberTelephone")
                 End If
+                ViewState("MemberID") = dt.Rows(0)("MemberID")
                 Exit Sub
             Else
                 DataGrid2.DataSource = dt
@@ -353,7 +354,7 @@ Public Class input
             End If
         End If
 
-        If txtTime.Text = "--" Then
+        If DropDownList1.SelectedItem.ToString = "--" Then
             pTime = "00:00:00"
         Else
             If IsNumeric(Trim(txtTime.Text)) Then

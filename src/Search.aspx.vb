@@ -175,7 +175,7 @@ Public Class Search
             DataGrid2.HeaderStyle.BackColor = System.Drawing.Color.FromArgb(CInt(bg))
         End If
 
-        If Request.QueryString("AppointmentID") <> "" Then
+        If Not IsPostBack And Request.QueryString("AppointmentID") <> "" Then
             mBindDataQueryString()
         End If
 
@@ -190,7 +190,7 @@ Public Class Search
     Private Sub ImageButton1_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles ImageButton1.Click
         DataGrid2.CurrentPageIndex = 0
         Dim strChkDate As String
-        strChkDate = SelectManyDate(txtSelectDateStart.Text, txtSelectDateEnd.Text, " InsertDate >= ", "  InsertDate >= ")
+        strChkDate = SelectManyDate(txtSelectDateStart.Text, txtSelectDateEnd.Text, " And InsertDate >= ", " And Date(InsertDate) <= ")
 
         If strChkDate = "xxx" Then
             txtSelectDateStart.Text = ""
@@ -202,7 +202,7 @@ Public Class Search
                 "Where" + ChkData()
             Else
                 pStrSQL = "Select AppointmentID,FirstName,LastName,Concat(FirstName,' ',LastName)as MemberName,Telephone,Concat('<A HREF=\'Search.aspx\?AppointmentID=',AppointmentID,'\'>',FirstName,' ',LastName,'</a>')as Link From MemberAppointment " + _
-                "Where" + ChkData() + " And " & strChkDate
+                "Where" + ChkData() + strChkDate
             End If
 
             Try
@@ -277,7 +277,7 @@ Public Class Search
 
                     pStrSQL = "Insert INTO MemberAppointment " + _
                                    "(MemberID,Telephone,FirstName,LastName,AppointDate,Note,Status,InsertDate,InputBy) " + _
-                                   "Values ('" & ViewState("MemberID") & "','" & strMemberID & "','" & EscapeSql(strName) & "','" & EscapeSql(strLast) & "',NOW(),'" & EscapeSql(txtNote.Text) & "','0',NOW(),'" & Session("StaffID") & "')"
+                                   "Values ('" & ViewState("MemberID") & "','" & EscapeSql(txtTel.Text) & "','" & EscapeSql(strName) & "','" & EscapeSql(strLast) & "',NOW(),'" & EscapeSql(txtNote.Text) & "','0',NOW(),'" & Session("StaffID") & "')"
 
                     oTrans = oConn.BeginTransaction(IsolationLevel.RepeatableRead)
                     Try
