@@ -119,6 +119,7 @@ Public Class PrePaidFill
                 Return "xxx"
             End If
         ElseIf txtSelectDateStart.Text = txtSelectDateEnd.Text Then '11/11/2007 = 11/11/2007
+            If IsDate(txtSelectDateStart.Text) = False Then Return "xxx"
             Return " And prepaidcardinfo.CreateDate >= " & SYNClass.ClassWeb.FormatDate(CDate(txtSelectDateStart.Text)) & " And prepaidcardinfo.CreateDate <= " & SYNClass.ClassWeb.FormatDate(CDate(txtSelectDateStart.Text).AddDays(1))
         ElseIf txtSelectDateStart.Text <> "" And txtSelectDateEnd.Text <> "" Then
             If IsDate(txtSelectDateStart.Text) = False Then
@@ -222,16 +223,16 @@ Public Class PrePaidFill
             pStrSQL = "SELECT productlevel.ProductLevelName,members.MemberCode,prepaidcardinfo.CardID,FORMAT(prepaidcardhistory.Amount,2)as Amount," & _
                 "CONCAT(MemberFirstName,' ',MemberLastName)as Membername," & _
                 "CONCAT(DAYOFMONTH(prepaidcardinfo.CreateDate),' ',MONTHNAME(prepaidcardinfo.CreateDate),' ',(YEAR(prepaidcardinfo.CreateDate))+543)as CreateDate " & _
-                "FROM (((productlevel INNER JOIN prepaidcardinfo ON productlevel.ProductLevelID = prepaidcardinfo.ProductLevelID) INNER JOIN prepaidcardhistory ON productlevel.ProductLevelID = prepaidcardhistory.ProductLevelID) LEFT OUTER JOIN members ON prepaidcardinfo.MemberID = members.MemberID) " & _
+                "FROM (((productlevel INNER JOIN prepaidcardinfo ON productlevel.ProductLevelID = prepaidcardinfo.ProductLevelID) INNER JOIN prepaidcardhistory ON prepaidcardinfo.CardID = prepaidcardhistory.CardID AND productlevel.ProductLevelID = prepaidcardhistory.ProductLevelID) LEFT OUTER JOIN members ON prepaidcardinfo.MemberID = members.MemberID) " & _
                 "WHERE (prepaidcardhistory.TransactionID = 0) " & _
-                strDate & " And smartcardhistory.InsertProductLevelID IN " & getUsr.mSelectListBox(ListBox1)
+                strDate & " And prepaidcardhistory.InsertProductLevelID IN " & getUsr.mSelectListBox(ListBox1)
         Else
             pStrSQL = "SELECT productlevel.ProductLevelName,members.MemberCode,prepaidcardinfo.CardID,FORMAT(prepaidcardhistory.Amount,2)as Amount," & _
                 "CONCAT(MemberFirstName,' ',MemberLastName)as Membername," & _
                 "CONCAT(DAYOFMONTH(prepaidcardinfo.CreateDate),' ',MONTHNAME(prepaidcardinfo.CreateDate),' ',(YEAR(prepaidcardinfo.CreateDate))+543)as CreateDate " & _
-                "FROM (((productlevel INNER JOIN prepaidcardinfo ON productlevel.ProductLevelID = prepaidcardinfo.ProductLevelID) INNER JOIN prepaidcardhistory ON productlevel.ProductLevelID = prepaidcardhistory.ProductLevelID) LEFT OUTER JOIN members ON prepaidcardinfo.MemberID = members.MemberID) " & _
+                "FROM (((productlevel INNER JOIN prepaidcardinfo ON productlevel.ProductLevelID = prepaidcardinfo.ProductLevelID) INNER JOIN prepaidcardhistory ON prepaidcardinfo.CardID = prepaidcardhistory.CardID AND productlevel.ProductLevelID = prepaidcardhistory.ProductLevelID) LEFT OUTER JOIN members ON prepaidcardinfo.MemberID = members.MemberID) " & _
                 "WHERE (prepaidcardhistory.TransactionID = 0) " & _
-                strDate & " And smartcardhistory.InsertProductLevelID = " & ViewState("ProductLevelID")
+                strDate & " And prepaidcardhistory.InsertProductLevelID = " & ViewState("ProductLevelID")
         End If
 
         Try

@@ -122,7 +122,7 @@ Public Class Prepaid
             ' columns. Its column count and order must match the first SELECT. The ORDER BY sorts
             ' the whole UNION.
             mString = mString & " UNION Select CardID, PayTypeID, CardNo, FORMAT(CurrentAmountMoney,2) as CurrentAmountMoney, " & _
-                        "'' as ExpireDate, MemberID, " & _
+                        "'' as ExpireDate, 'xxx' as MemberID, " & _
                         " CONCAT('NoMember', ' ', ' ') as FirstName, 'xxx' as MemberTelephone,'xxx' as MemberMobile,'xxx' as MemberCode " & _
                         " From PrepaidCardInfo " & _
                         " Where Deleted = 0 AND MemberID <= 0 AND PayTypeID = 9 " & _
@@ -159,7 +159,7 @@ Public Class Prepaid
                 gCRMonth += vDT.Rows(i).Item("CurrentAmountMoney")
                 ' The amount becomes a link that opens the card detail in a 750x600 popup, keyed
                 ' by this row's CardID and MemberID.
-                vDT.Rows(i).Item("CurrentAmountMoney") = getUsr.getAHrefPopUp(vDT.Rows(i).Item("CurrentAmountMoney"), "CardDetail.aspx?CardID=" & vDT.Rows(i).Item("CardID") & "&MemberID=" & vDT.Rows(i).Item("MemberID"), 750, 600)
+                vDT.Rows(i).Item("CurrentAmountMoney") = getUsr.getAHrefPopUp(vDT.Rows(i).Item("CurrentAmountMoney"), "CardDetail2.aspx?CardID=" & vDT.Rows(i).Item("CardID") & "&MemberID=" & vDT.Rows(i).Item("MemberID"), 750, 600)
             Next
             ' This is always true here because of the early exit above, so the total row is only
             ' added when there is at least one card.
@@ -274,7 +274,7 @@ Public Class Prepaid
                         " AND pf.MemberID <> 0 AND PayTypeID = 9 "
 
             mString = mString & " UNION Select CardID, PayTypeID, CardNo, FORMAT(CurrentAmountMoney,2) as CurrentAmountMoney, " & _
-                        "'' as ExpireDate, MemberID, " & _
+                        "'' as ExpireDate, 'xxx' as MemberID, " & _
                         " CONCAT('NoMember', ' ', ' ') as FirstName, 'xxx' as MemberTelephone,'xxx' as MemberMobile,'xxx' as MemberCode " & _
                         " From PrepaidCardInfo " & _
                         " Where Deleted = 0 AND MemberID <= 0 AND PayTypeID = 9 " & _

@@ -134,7 +134,7 @@ Public Class SmartCard
 
             mString = "Select pf.CardID, FORMAT(CurrentAmountMoney,2) as CurrentAmountMoney, DATE_FORMAT(ExpireDate,'%d %b %Y') as ExpireDate" &
                       ", pf.MemberID,CONCAT(MemberFirstName, ' ', MemberLastName) as FirstName, m.MemberTelephone,m.MemberMobile, m.MemberCode" &
-                      ", FORMAT(SUM(c.Amount),2) As RemainingAmount From SmartCardInfo  pf, Members m left outer join SmartCardHistory c on pf.CardID=c.CardID" &
+                      ", FORMAT(SUM(c.Amount),2) As RemainingAmount From (SmartCardInfo  pf, Members m) left outer join SmartCardHistory c on pf.CardID=c.CardID" &
                       " AND pf.ProductLevelID=c.ProductLevelID Where(pf.Deleted = 0 And pf.MemberID = m.MemberID And pf.MemberID <> 0) Group By pf.CardID"
             myBindData(mString)
 
@@ -165,7 +165,7 @@ Public Class SmartCard
 
         mString = "Select pf.CardID, FORMAT(CurrentAmountMoney,2) as CurrentAmountMoney, DATE_FORMAT(ExpireDate,'%d %b %Y')as ExpireDate" &
                   ", pf.MemberID, CONCAT(MemberFirstName, ' ', MemberLastName) as FirstName, m.MemberTelephone, m.MemberMobile,m.MemberCode" &
-                  " , FORMAT(SUM(c.Amount),2) As RemainingAmount From SmartCardInfo  pf, Members m left outer join SmartCardHistory c on pf.CardID=c.CardID" &
+                  " , FORMAT(SUM(c.Amount),2) As RemainingAmount From (SmartCardInfo  pf, Members m) left outer join SmartCardHistory c on pf.CardID=c.CardID" &
                   " AND pf.ProductLevelID=c.ProductLevelID Where(pf.Deleted = 0 And pf.MemberID = m.MemberID And pf.MemberID <> 0)"
 
         'Get Txt Command
@@ -249,12 +249,12 @@ Public Class SmartCard
             Panel1.Visible = True
             mString = "Select pf.CardID,  FORMAT(CurrentAmountMoney,2) as CurrentAmountMoney, DATE_FORMAT(ExpireDate,'%d %b %Y')as ExpireDate" &
                       ", pf.MemberID, CONCAT(m.MemberFirstName, ' ', m.MemberLastName) as FirstName, m.MemberTelephone, m.MemberMobile" &
-                      ", m.MemberCode, FORMAT(SUM(c.Amount),2) As RemainingAmount From SmartCardInfo  pf, Members m left outer join" &
+                      ", m.MemberCode, FORMAT(SUM(c.Amount),2) As RemainingAmount From (SmartCardInfo  pf, Members m) left outer join" &
                       " SmartCardHistory c on pf.CardID=c.CardID AND pf.ProductLevelID=c.ProductLevelID Where(pf.Deleted = 0 And pf.MemberID = m.MemberID" &
                       " And pf.MemberID <> 0)"
 
             mString = mString & " UNION Select pf.CardID, FORMAT(CurrentAmountMoney,2) as CurrentAmountMoney, '' as ExpireDate" &
-                      ", 'xxx' as MemberID,CONCAT('NoMember', ' ', ' ') as FirstName, 'xxx' as MemberTelephone,'xxx' as MemberMobile,'xxx' as MemberCode, FORMAT(SUM(c.Amount),2) As RemainingAmount From SmartCardInfo  pf, Members m left outer join SmartCardHistory c on pf.CardID=c.CardID" &
+                      ", 'xxx' as MemberID,CONCAT('NoMember', ' ', ' ') as FirstName, 'xxx' as MemberTelephone,'xxx' as MemberMobile,'xxx' as MemberCode, FORMAT(SUM(c.Amount),2) As RemainingAmount From (SmartCardInfo  pf, Members m) left outer join SmartCardHistory c on pf.CardID=c.CardID" &
                       " AND pf.ProductLevelID=c.ProductLevelID Where(pf.Deleted = 0 And pf.MemberID = m.MemberID And pf.MemberID <> 0) Group By pf.CardID"
 
             myBindData(mString)
