@@ -118,7 +118,7 @@ Public Class Void
     End Sub
     Public Sub mBindListBox1()
 
-        pStrSQL = "Select ProductGroupID,ProductGroupName From ProductGroup Where Deleted = 0 And ProductLevelID =2;"
+        pStrSQL = "Select ProductGroupID,ProductGroupName From ProductGroup Where Deleted = 0 And ProductLevelID = " & CInt(DropDownList1.SelectedValue)
 
         getUsr.mBindListBox(pStrSQL, oConn, "ProductGroupID", "ProductGroupName", ListBox1)
 
@@ -309,6 +309,7 @@ Public Class Void
                 Exit Sub
             End If
             For statusID = 3 To 4
+                main_Group = "" : main_Dept = ""
                 If statusID = 3 Then
                     resultRow = resultTable.NewRow()
                     resultRow("ProductName") = "<font color='#FF0000'>Void</font>"
@@ -397,7 +398,7 @@ Public Class Void
                 resultRow = resultTable.NewRow()
                 resultRow("ProductName") = ""
                 resultTable.Rows.Add(resultRow)
-                If dt1.Rows.Count <> 0 Then
+                If dt1.Select("OrderStatusID = " & statusID).Length > 0 Then
                     If statusID = 3 Then
                         resultRow = resultTable.NewRow()
                         resultRow("ProductName") = "<B>Other Menu</B>"
@@ -425,25 +426,25 @@ Public Class Void
                     Else
                         resultRow = resultTable.NewRow()
                         resultRow("ProductName") = "<B>Other Menu</B>"
-                        If IsDBNull(dt1.Rows(1).Item("Amount")) Then
+                        If IsDBNull(dt1.Rows(dt1.Rows.Count - 1).Item("Amount")) Then
                             resultRow("Amount") = "0.00"
                         Else
-                            resultRow("Amount") = dt1.Rows(1).Item("Amount")
+                            resultRow("Amount") = dt1.Rows(dt1.Rows.Count - 1).Item("Amount")
                         End If
-                        If IsDBNull(dt1.Rows(1).Item("TotalPrice")) Then
+                        If IsDBNull(dt1.Rows(dt1.Rows.Count - 1).Item("TotalPrice")) Then
                             resultRow("TotalPrice") = "0.00"
                         Else
-                            resultRow("TotalPrice") = dt1.Rows(1).Item("TotalPrice")
+                            resultRow("TotalPrice") = dt1.Rows(dt1.Rows.Count - 1).Item("TotalPrice")
                         End If
-                        If IsDBNull(dt1.Rows(1).Item("DisCountPrice")) Then
+                        If IsDBNull(dt1.Rows(dt1.Rows.Count - 1).Item("DisCountPrice")) Then
                             resultRow("DisCountPrice") = "0.00"
                         Else
-                            resultRow("DisCountPrice") = dt1.Rows(1).Item("DisCountPrice")
+                            resultRow("DisCountPrice") = dt1.Rows(dt1.Rows.Count - 1).Item("DisCountPrice")
                         End If
-                        If IsDBNull(dt1.Rows(1).Item("SalePrice")) Then
+                        If IsDBNull(dt1.Rows(dt1.Rows.Count - 1).Item("SalePrice")) Then
                             resultRow("SalePrice") = "0.00"
                         Else
-                            resultRow("SalePrice") = dt1.Rows(1).Item("SalePrice")
+                            resultRow("SalePrice") = dt1.Rows(dt1.Rows.Count - 1).Item("SalePrice")
                         End If
                         resultTable.Rows.Add(resultRow)
                     End If
@@ -549,6 +550,7 @@ Public Class Void
                 Exit Sub
             End If
             For statusID = 3 To 4
+                main_Group = "" : main_Dept = ""
                 If statusID = 3 Then
                     resultRow = resultTable.NewRow()
                     resultRow("ProductName") = "<font color='#FF0000'>Void</font>"
@@ -618,7 +620,7 @@ Public Class Void
                 resultRow = resultTable.NewRow()
                 resultRow("ProductName") = ""
                 resultTable.Rows.Add(resultRow)
-                If dt1.Rows.Count <> 0 Then
+                If dt1.Select("OrderStatusID = " & statusID).Length > 0 Then
                     If statusID = 3 Then
                         resultRow = resultTable.NewRow()
                         resultRow("ProductName") = "<B>Other Menu</B>"
@@ -646,25 +648,25 @@ Public Class Void
                     Else
                         resultRow = resultTable.NewRow()
                         resultRow("ProductName") = "<B>Other Menu</B>"
-                        If IsDBNull(dt1.Rows(1).Item("Amount")) Then
+                        If IsDBNull(dt1.Rows(dt1.Rows.Count - 1).Item("Amount")) Then
                             resultRow("Amount") = "0.00"
                         Else
-                            resultRow("Amount") = dt1.Rows(1).Item("Amount")
+                            resultRow("Amount") = dt1.Rows(dt1.Rows.Count - 1).Item("Amount")
                         End If
-                        If IsDBNull(dt1.Rows(1).Item("TotalPrice")) Then
+                        If IsDBNull(dt1.Rows(dt1.Rows.Count - 1).Item("TotalPrice")) Then
                             resultRow("TotalPrice") = "0.00"
                         Else
-                            resultRow("TotalPrice") = dt1.Rows(1).Item("TotalPrice")
+                            resultRow("TotalPrice") = dt1.Rows(dt1.Rows.Count - 1).Item("TotalPrice")
                         End If
-                        If IsDBNull(dt1.Rows(1).Item("DisCountPrice")) Then
+                        If IsDBNull(dt1.Rows(dt1.Rows.Count - 1).Item("DisCountPrice")) Then
                             resultRow("DisCountPrice") = "0.00"
                         Else
-                            resultRow("DisCountPrice") = dt1.Rows(1).Item("DisCountPrice")
+                            resultRow("DisCountPrice") = dt1.Rows(dt1.Rows.Count - 1).Item("DisCountPrice")
                         End If
-                        If IsDBNull(dt1.Rows(1).Item("SalePrice")) Then
+                        If IsDBNull(dt1.Rows(dt1.Rows.Count - 1).Item("SalePrice")) Then
                             resultRow("SalePrice") = "0.00"
                         Else
-                            resultRow("SalePrice") = dt1.Rows(1).Item("SalePrice")
+                            resultRow("SalePrice") = dt1.Rows(dt1.Rows.Count - 1).Item("SalePrice")
                         End If
                         resultTable.Rows.Add(resultRow)
                     End If
@@ -771,6 +773,7 @@ Public Class Void
                 Exit Sub
             End If
             For statusID = 3 To 4
+                main_Group = ""
                 If statusID = 3 Then
                     resultRow = resultTable.NewRow()
                     resultRow("ProductName") = "<font color='#FF0000'>Void</font>"
@@ -814,7 +817,7 @@ Public Class Void
                         End If
                     End If
                 Next
-                If dt1.Rows.Count > statusID - 3 Then
+                If dt1.Select("OrderStatusID = " & statusID).Length > 0 Then
                     If statusID = 3 Then
                         resultRow = resultTable.NewRow()
                         resultRow("ProductName") = "<B>Other Menu</B>"
@@ -846,29 +849,29 @@ Public Class Void
                     Else
                         resultRow = resultTable.NewRow()
                         resultRow("ProductName") = "<B>Other Menu</B>"
-                        If IsDBNull(dt1.Rows(1).Item("Amount")) Then
+                        If IsDBNull(dt1.Rows(dt1.Rows.Count - 1).Item("Amount")) Then
                             resultRow("Amount") = "0.00"
                         Else
-                            resultRow("Amount") = dt1.Rows(1).Item("Amount")
-                            member_CountAmount += dt1.Rows(1).Item("Amount")
+                            resultRow("Amount") = dt1.Rows(dt1.Rows.Count - 1).Item("Amount")
+                            member_CountAmount += dt1.Rows(dt1.Rows.Count - 1).Item("Amount")
                         End If
-                        If IsDBNull(dt1.Rows(1).Item("TotalPrice")) Then
+                        If IsDBNull(dt1.Rows(dt1.Rows.Count - 1).Item("TotalPrice")) Then
                             resultRow("TotalPrice") = "0.00"
                         Else
-                            resultRow("TotalPrice") = dt1.Rows(1).Item("TotalPrice")
-                            member_CountTotalPrice += dt1.Rows(1).Item("TotalPrice")
+                            resultRow("TotalPrice") = dt1.Rows(dt1.Rows.Count - 1).Item("TotalPrice")
+                            member_CountTotalPrice += dt1.Rows(dt1.Rows.Count - 1).Item("TotalPrice")
                         End If
-                        If IsDBNull(dt1.Rows(1).Item("DisCountPrice")) Then
+                        If IsDBNull(dt1.Rows(dt1.Rows.Count - 1).Item("DisCountPrice")) Then
                             resultRow("DisCountPrice") = "0.00"
                         Else
-                            resultRow("DisCountPrice") = dt1.Rows(1).Item("DisCountPrice")
-                            member_CountDisCountPrice += dt1.Rows(1).Item("DisCountPrice")
+                            resultRow("DisCountPrice") = dt1.Rows(dt1.Rows.Count - 1).Item("DisCountPrice")
+                            member_CountDisCountPrice += dt1.Rows(dt1.Rows.Count - 1).Item("DisCountPrice")
                         End If
-                        If IsDBNull(dt1.Rows(1).Item("SalePrice")) Then
+                        If IsDBNull(dt1.Rows(dt1.Rows.Count - 1).Item("SalePrice")) Then
                             resultRow("SalePrice") = "0.00"
                         Else
-                            resultRow("SalePrice") = dt1.Rows(1).Item("SalePrice")
-                            member_CountSalePrice += dt1.Rows(1).Item("SalePrice")
+                            resultRow("SalePrice") = dt1.Rows(dt1.Rows.Count - 1).Item("SalePrice")
+                            member_CountSalePrice += dt1.Rows(dt1.Rows.Count - 1).Item("SalePrice")
                         End If
                         resultTable.Rows.Add(resultRow)
                     End If
@@ -930,6 +933,7 @@ Public Class Void
             End If
         Else
             pStrTransaction = ClassWeb.SelectManyDate(txtSelectDateStart.Text, txtSelectDateEnd.Text, " And odd.SaleDate >= ", " And odd.SaleDate <= ")
+            If pStrTransaction = "xxx" Then Return "xxx"
         End If
 
         If ListBox1.SelectedIndex.ToString = -1 Then
@@ -975,6 +979,7 @@ Public Class Void
             End If
         Else
             pStrTransaction = ClassWeb.SelectManyDate(txtSelectDateStart.Text, txtSelectDateEnd.Text, " And odd.SaleDate >= ", " And odd.SaleDate <= ")
+            If pStrTransaction = "xxx" Then Return "xxx"
         End If
 
         If ListBox1.SelectedIndex.ToString = -1 Then
@@ -1020,6 +1025,7 @@ Public Class Void
             End If
         Else
             pStrTransaction = ClassWeb.SelectManyDate(txtSelectDateStart.Text, txtSelectDateEnd.Text, " And odd.SaleDate >= ", " And odd.SaleDate <= ")
+            If pStrTransaction = "xxx" Then Return "xxx"
         End If
 
         If ListBox1.SelectedIndex.ToString = -1 Then

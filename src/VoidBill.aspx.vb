@@ -361,11 +361,11 @@ Public Class VoidBill
         dt2.Columns.Add(New DataColumn("TotalPrice", System.Type.GetType("System.String")))
         dt2.Columns.Add(New DataColumn("SalePrice", System.Type.GetType("System.String")))
         dt2.Columns.Add(New DataColumn("DisCountPrice", System.Type.GetType("System.String")))
-        pStrSQL = "Select DISTINCT od.OrderStatusID,ot.TransactionStatusID,ot.TransactionID,ot.ComputerID,ReceiptMonth,ReceiptYear,ReceiptID,FORMAT(SUM(odd.TotalPrice),2)as TotalPrice,FORMAT(SUM(odd.SalePrice),2)as SalePrice,FORMAT(SUM(odd.TotalPrice-odd.SalePrice),2)as DisCountPrice,Concat(st.StaffFirstName,' ',st.StaffLastName)as StaffName From OrderTransaction ot,OrderDetail od,Staffs st Left Join OrderDiscountDetail odd ON od.OrderDetailID = odd.OrderDetailID And ot.ComputerID = odd.ComputerID And od.ComputerID = odd.ComputerID And ot.TransactionID = odd.TransactionID And od.TransactionID = odd.TransactionID Where (ot.TransactionStatusID IN (5,8) or (ot.TransactionStatusID = 2 And od.OrderStatusID In (3,4))) And ot.ComputerID = od.ComputerID And od.VoidStaffID = st.StaffID  And ot.ShopID = " + DropDownList1.SelectedValue.ToString + DateDT + " And ot.TransactionID = od.TransactionID Group By ReceiptID,ReceiptMonth,ReceiptYear Order By  ReceiptMonth,ReceiptID,ReceiptYear DESC"
+        pStrSQL = "Select DISTINCT od.OrderStatusID,ot.TransactionStatusID,ot.TransactionID,ot.ComputerID,ReceiptMonth,ReceiptYear,ReceiptID,FORMAT(SUM(odd.TotalPrice),2)as TotalPrice,FORMAT(SUM(odd.SalePrice),2)as SalePrice,FORMAT(SUM(odd.TotalPrice-odd.SalePrice),2)as DisCountPrice,Concat(st.StaffFirstName,' ',st.StaffLastName)as StaffName From (OrderTransaction ot,OrderDetail od,Staffs st) Left Join OrderDiscountDetail odd ON od.OrderDetailID = odd.OrderDetailID And ot.ComputerID = odd.ComputerID And od.ComputerID = odd.ComputerID And ot.TransactionID = odd.TransactionID And od.TransactionID = odd.TransactionID Where (ot.TransactionStatusID IN (5,8) or (ot.TransactionStatusID = 2 And od.OrderStatusID In (3,4))) And ot.ComputerID = od.ComputerID And od.VoidStaffID = st.StaffID  And ot.ShopID = " + DropDownList1.SelectedValue.ToString + DateDT + " And ot.TransactionID = od.TransactionID Group By ReceiptID,ReceiptMonth,ReceiptYear Order By  ReceiptMonth,ReceiptID,ReceiptYear DESC"
         Try
             dt = ListDataMember(pStrSQL, oConn)
 
-            DataGrid2.Visible = False
+            DataGrid2.Visible = False : DataGrid1.Visible = True
             If dt.Rows.Count = 0 Then
                 DataGrid1.DataSource = dt
                 DataGrid1.DataBind()
@@ -434,7 +434,7 @@ Public Class VoidBill
             Exit Sub
         End If
         Dim dt2 As New DataTable
-        DataGrid1.Visible = False
+        DataGrid1.Visible = False : DataGrid2.Visible = True
         If RadioButton4.Checked = True Then
             DateDT = ChkDate1()
         End If
@@ -454,7 +454,7 @@ Public Class VoidBill
         If ListBox1.SelectedIndex = -1 Then
             tmpSQL1 = "Select DISTINCT st.StaffID,Concat(st.StaffFirstName,' ',st.StaffLastName)as staffName From Staffs st,OrderTransaction ot Where ot.VoidStaffID = st.StaffID  And ot.ShopID = " + DropDownList1.SelectedValue.ToString + DateDT
         Else
-            tmpSQL1 = "Select DISTINCT st.StaffID,Concat(st.StaffFirstName,' ',st.StaffLastName)as staffName From Staffs st,OrderTransaction ot Where ot.VoidStaffID = st.StaffID And StaffID IN " + " And ot.ShopID = " + DropDownList1.SelectedValue.ToString + getUsr.mSelectListBox(ListBox1) + DateDT
+            tmpSQL1 = "Select DISTINCT st.StaffID,Concat(st.StaffFirstName,' ',st.StaffLastName)as staffName From Staffs st,OrderTransaction ot Where ot.VoidStaffID = st.StaffID And StaffID IN " + getUsr.mSelectListBox(ListBox1) + " And ot.ShopID = " + DropDownList1.SelectedValue.ToString + DateDT
         End If
         Try
             dt2.Columns.Add(New DataColumn("ReceiptNo", System.Type.GetType("System.String")))
@@ -469,7 +469,7 @@ Public Class VoidBill
             Else
                 If dt.Rows.Count = 1 Then
 
-                    tmpSQL = "Select DISTINCT ot.TransactionID,ot.ComputerID,ReceiptMonth,ReceiptYear,ReceiptID,FORMAT(SUM(odd.TotalPrice),2)as TotalPrice,FORMAT(SUM(odd.SalePrice),2)as SalePrice,FORMAT(SUM(odd.TotalPrice-odd.SalePrice),2)as DisCountPrice,Concat(st.StaffFirstName,' ',st.StaffLastName)as StaffName From OrderTransaction ot,OrderDetail od,Staffs st Left Join OrderDiscountDetail odd ON od.OrderDetailID = odd.OrderDetailID And ot.ComputerID = odd.ComputerID And od.ComputerID = odd.ComputerID And ot.TransactionID = odd.TransactionID And od.TransactionID = odd.TransactionID Where (ot.TransactionStatusID IN (5,8) or (ot.TransactionStatusID = 2 And od.OrderStatusID In (3,4))) And ot.ComputerID = od.ComputerID And od.VoidStaffID = st.StaffID And ot.TransactionID = od.TransactionID  And ot.ShopID = " + DropDownList1.SelectedValue.ToString + " And ot.VoidStaffID = " & dt.Rows(0)("StaffID") & DateDT & " Group By ReceiptID,ReceiptMonth,ReceiptYear Order By  ReceiptMonth,ReceiptID,ReceiptYear DESC"
+                    tmpSQL = "Select DISTINCT ot.TransactionID,ot.ComputerID,ReceiptMonth,ReceiptYear,ReceiptID,FORMAT(SUM(odd.TotalPrice),2)as TotalPrice,FORMAT(SUM(odd.SalePrice),2)as SalePrice,FORMAT(SUM(odd.TotalPrice-odd.SalePrice),2)as DisCountPrice,Concat(st.StaffFirstName,' ',st.StaffLastName)as StaffName From (OrderTransaction ot,OrderDetail od,Staffs st) Left Join OrderDiscountDetail odd ON od.OrderDetailID = odd.OrderDetailID And ot.ComputerID = odd.ComputerID And od.ComputerID = odd.ComputerID And ot.TransactionID = odd.TransactionID And od.TransactionID = odd.TransactionID Where (ot.TransactionStatusID IN (5,8) or (ot.TransactionStatusID = 2 And od.OrderStatusID In (3,4))) And ot.ComputerID = od.ComputerID And od.VoidStaffID = st.StaffID And ot.TransactionID = od.TransactionID  And ot.ShopID = " + DropDownList1.SelectedValue.ToString + " And ot.VoidStaffID = " & dt.Rows(0)("StaffID") & DateDT & " Group By ReceiptID,ReceiptMonth,ReceiptYear Order By  ReceiptMonth,ReceiptID,ReceiptYear DESC"
                     dtOrder = ListDataMember(tmpSQL, oConn)
 
                     If dtOrder.Rows.Count = 0 Then
@@ -485,27 +485,27 @@ Public Class VoidBill
                         dr = dt2.NewRow
                         For j = 0 To dtOrder.Rows.Count - 1
                             dr = dt2.NewRow
-                            dr("ReceiptNo") = getUsr.getAHrefPopUp(GentCode(dt.Rows(j)("TransactionID"), dt.Rows(j)("ComputerID"), oConn), "Detail.aspx?TransactionID=" & dt.Rows(j)("TransactionID") & "&ComputerID=" & dt.Rows(j)("ComputerID"), 450, 300)
-                            If IsDBNull(dt.Rows(i)("TotalPrice")) = True Then
+                            dr("ReceiptNo") = getUsr.getAHrefPopUp(GentCode(dtOrder.Rows(j)("TransactionID"), dtOrder.Rows(j)("ComputerID"), oConn), "Detail.aspx?TransactionID=" & dtOrder.Rows(j)("TransactionID") & "&ComputerID=" & dtOrder.Rows(j)("ComputerID"), 450, 300)
+                            If IsDBNull(dtOrder.Rows(j)("TotalPrice")) = True Then
                                 dr("TotalPrice") = "0.00"
                                 tmpPrice = 0.00 + tmpPrice
                             Else
-                                dr("TotalPrice") = dt.Rows(i)("TotalPrice")
-                                tmpPrice = tmpPrice + dt.Rows(i)("TotalPrice")
+                                dr("TotalPrice") = dtOrder.Rows(j)("TotalPrice")
+                                tmpPrice = tmpPrice + dtOrder.Rows(j)("TotalPrice")
                             End If
-                            If IsDBNull(dt.Rows(i)("DisCountPrice")) = True Then
+                            If IsDBNull(dtOrder.Rows(j)("DisCountPrice")) = True Then
                                 dr("DisCountPrice") = "0.00"
                                 DiscountPrice = 0.00 + DiscountPrice
                             Else
-                                dr("DisCountPrice") = dt.Rows(i)("DisCountPrice")
-                                DiscountPrice = DiscountPrice + dt.Rows(i)("DisCountPrice")
+                                dr("DisCountPrice") = dtOrder.Rows(j)("DisCountPrice")
+                                DiscountPrice = DiscountPrice + dtOrder.Rows(j)("DisCountPrice")
                             End If
-                            If IsDBNull(dt.Rows(i)("SalePrice")) = True Then
+                            If IsDBNull(dtOrder.Rows(j)("SalePrice")) = True Then
                                 dr("SalePrice") = "0.00"
                                 SalePrice = 0.00 + SalePrice
                             Else
-                                dr("SalePrice") = dt.Rows(i)("SalePrice")
-                                SalePrice = SalePrice + dt.Rows(i)("SalePrice")
+                                dr("SalePrice") = dtOrder.Rows(j)("SalePrice")
+                                SalePrice = SalePrice + dtOrder.Rows(j)("SalePrice")
 
                             End If
                             dt2.Rows.Add(dr)
@@ -521,7 +521,7 @@ Public Class VoidBill
                     End If
                 Else
                     For i = 0 To dt.Rows.Count - 1
-                        tmpSQL = "Select DISTINCT ot.TransactionID,ot.ComputerID,ReceiptMonth,ReceiptYear,ReceiptID,FORMAT(SUM(odd.TotalPrice),2)as TotalPrice,FORMAT(SUM(odd.SalePrice),2)as SalePrice,FORMAT(SUM(odd.TotalPrice-odd.SalePrice),2)as DisCountPrice,Concat(st.StaffFirstName,' ',st.StaffLastName)as StaffName From OrderTransaction ot,OrderDetail od,Staffs st Left Join OrderDiscountDetail odd ON od.OrderDetailID = odd.OrderDetailID And ot.ComputerID = odd.ComputerID And od.ComputerID = odd.ComputerID And ot.TransactionID = odd.TransactionID And od.TransactionID = odd.TransactionID Where (ot.TransactionStatusID IN (5,8) or (ot.TransactionStatusID = 2 And od.OrderStatusID In (3,4))) And ot.ComputerID = od.ComputerID And od.VoidStaffID = st.StaffID  And ((ot.VoidStaffID = " & dt.Rows(i)("StaffID") & ") OR ( od.VoidStaffID = " & dt.Rows(i)("StaffID") & " ))" & DateDT & " And ot.ShopID = " & DropDownList1.SelectedValue.ToString & " And ot.TransactionID = od.TransactionID Group By ReceiptID,ReceiptMonth,ReceiptYear Order By  ReceiptMonth,ReceiptID,ReceiptYear DESC"
+                        tmpSQL = "Select DISTINCT ot.TransactionID,ot.ComputerID,ReceiptMonth,ReceiptYear,ReceiptID,FORMAT(SUM(odd.TotalPrice),2)as TotalPrice,FORMAT(SUM(odd.SalePrice),2)as SalePrice,FORMAT(SUM(odd.TotalPrice-odd.SalePrice),2)as DisCountPrice,Concat(st.StaffFirstName,' ',st.StaffLastName)as StaffName From (OrderTransaction ot,OrderDetail od,Staffs st) Left Join OrderDiscountDetail odd ON od.OrderDetailID = odd.OrderDetailID And ot.ComputerID = odd.ComputerID And od.ComputerID = odd.ComputerID And ot.TransactionID = odd.TransactionID And od.TransactionID = odd.TransactionID Where (ot.TransactionStatusID IN (5,8) or (ot.TransactionStatusID = 2 And od.OrderStatusID In (3,4))) And ot.ComputerID = od.ComputerID And od.VoidStaffID = st.StaffID  And ((ot.VoidStaffID = " & dt.Rows(i)("StaffID") & ") OR ( od.VoidStaffID = " & dt.Rows(i)("StaffID") & " ))" & DateDT & " And ot.ShopID = " & DropDownList1.SelectedValue.ToString & " And ot.TransactionID = od.TransactionID Group By ReceiptID,ReceiptMonth,ReceiptYear Order By  ReceiptMonth,ReceiptID,ReceiptYear DESC"
                         dtOrder = ListDataMember(tmpSQL, oConn)
                         If dtOrder.Rows.Count = 0 Then
                             DataGrid2.DataSource = dt2
@@ -536,27 +536,27 @@ Public Class VoidBill
                             dt2.Rows.Add(dr)
                             For j = 0 To dtOrder.Rows.Count - 1
                                 dr = dt2.NewRow
-                                dr("ReceiptNo") = getUsr.getAHrefPopUp(GentCode(dt.Rows(j)("TransactionID"), dt.Rows(j)("ComputerID"), oConn), "Detail.aspx?TransactionID=" & dt.Rows(j)("TransactionID") & "&ComputerID=" & dt.Rows(j)("ComputerID"), 450, 300)
-                                If IsDBNull(dt.Rows(i)("TotalPrice")) = True Then
+                                dr("ReceiptNo") = getUsr.getAHrefPopUp(GentCode(dtOrder.Rows(j)("TransactionID"), dtOrder.Rows(j)("ComputerID"), oConn), "Detail.aspx?TransactionID=" & dtOrder.Rows(j)("TransactionID") & "&ComputerID=" & dtOrder.Rows(j)("ComputerID"), 450, 300)
+                                If IsDBNull(dtOrder.Rows(j)("TotalPrice")) = True Then
                                     dr("TotalPrice") = "0.00"
                                     tmpPrice = 0.00 + tmpPrice
                                 Else
-                                    dr("TotalPrice") = dt.Rows(i)("TotalPrice")
-                                    tmpPrice = tmpPrice + dt.Rows(i)("TotalPrice")
+                                    dr("TotalPrice") = dtOrder.Rows(j)("TotalPrice")
+                                    tmpPrice = tmpPrice + dtOrder.Rows(j)("TotalPrice")
                                 End If
-                                If IsDBNull(dt.Rows(i)("DisCountPrice")) = True Then
+                                If IsDBNull(dtOrder.Rows(j)("DisCountPrice")) = True Then
                                     dr("DisCountPrice") = "0.00"
                                     DiscountPrice = 0.00 + DiscountPrice
                                 Else
-                                    dr("DisCountPrice") = dt.Rows(i)("DisCountPrice")
-                                    DiscountPrice = DiscountPrice + dt.Rows(i)("DisCountPrice")
+                                    dr("DisCountPrice") = dtOrder.Rows(j)("DisCountPrice")
+                                    DiscountPrice = DiscountPrice + dtOrder.Rows(j)("DisCountPrice")
                                 End If
-                                If IsDBNull(dt.Rows(i)("SalePrice")) = True Then
+                                If IsDBNull(dtOrder.Rows(j)("SalePrice")) = True Then
                                     dr("SalePrice") = "0.00"
                                     SalePrice = 0.00 + SalePrice
                                 Else
-                                    dr("SalePrice") = dt.Rows(i)("SalePrice")
-                                    SalePrice = SalePrice + dt.Rows(i)("SalePrice")
+                                    dr("SalePrice") = dtOrder.Rows(j)("SalePrice")
+                                    SalePrice = SalePrice + dtOrder.Rows(j)("SalePrice")
 
                                 End If
                                 dt2.Rows.Add(dr)
@@ -589,7 +589,7 @@ Public Class VoidBill
             Exit Sub
         End If
         Dim dt2 As New DataTable
-        DataGrid2.Visible = False
+        DataGrid2.Visible = False : DataGrid1.Visible = True
         Dim dr As DataRow
         If RadioButton4.Checked = True Then
             DateDT = ChkDate1()
@@ -609,7 +609,7 @@ Public Class VoidBill
         dt2.Columns.Add(New DataColumn("SalePrice", System.Type.GetType("System.String")))
         dt2.Columns.Add(New DataColumn("DisCountPrice", System.Type.GetType("System.String")))
         getDataDropDownList2()
-        pStrSQL = "Select DISTINCT ot.TransactionStatusID,od.OrderStatusID,ot.TransactionID,ot.ComputerID,ReceiptMonth,ReceiptYear,ReceiptID,FORMAT(SUM(odd.TotalPrice),2)as TotalPrice,FORMAT(SUM(odd.SalePrice),2)as SalePrice,FORMAT(SUM(odd.TotalPrice-odd.SalePrice),2)as DisCountPrice,Concat(st.StaffFirstName,' ',st.StaffLastName)as StaffName From OrderTransaction ot,OrderDetail od,Staffs st Left Join OrderDiscountDetail odd ON od.OrderDetailID = odd.OrderDetailID And ot.ComputerID = odd.ComputerID And od.ComputerID = odd.ComputerID And ot.TransactionID = odd.TransactionID And od.TransactionID = odd.TransactionID Where (ot.TransactionStatusID IN (5,8) or (ot.TransactionStatusID = 2 And od.OrderStatusID In (3,4))) And ot.ComputerID = od.ComputerID  And ot.ReceiptYear = " & ViewState("intYear") & " And ot.ReceiptMonth = " & ViewState("intMonth") & " And ot.ReceiptID = " & ChktxtReceiptID() & DateDT & " And ot.ShopID = " & DropDownList1.SelectedValue.ToString & " And od.VoidStaffID = st.StaffID And ot.TransactionID = od.TransactionID Group By ReceiptID,ReceiptMonth,ReceiptYear Order By  ReceiptMonth,ReceiptID,ReceiptYear DESC"
+        pStrSQL = "Select DISTINCT ot.TransactionStatusID,od.OrderStatusID,ot.TransactionID,ot.ComputerID,ReceiptMonth,ReceiptYear,ReceiptID,FORMAT(SUM(odd.TotalPrice),2)as TotalPrice,FORMAT(SUM(odd.SalePrice),2)as SalePrice,FORMAT(SUM(odd.TotalPrice-odd.SalePrice),2)as DisCountPrice,Concat(st.StaffFirstName,' ',st.StaffLastName)as StaffName From (OrderTransaction ot,OrderDetail od,Staffs st) Left Join OrderDiscountDetail odd ON od.OrderDetailID = odd.OrderDetailID And ot.ComputerID = odd.ComputerID And od.ComputerID = odd.ComputerID And ot.TransactionID = odd.TransactionID And od.TransactionID = odd.TransactionID Where (ot.TransactionStatusID IN (5,8) or (ot.TransactionStatusID = 2 And od.OrderStatusID In (3,4))) And ot.ComputerID = od.ComputerID  And ot.ReceiptYear = " & ViewState("intYear") & " And ot.ReceiptMonth = " & ViewState("intMonth") & " And ot.ReceiptID = " & ChktxtReceiptID() & DateDT & " And ot.ShopID = " & DropDownList1.SelectedValue.ToString & " And od.VoidStaffID = st.StaffID And ot.TransactionID = od.TransactionID Group By ReceiptID,ReceiptMonth,ReceiptYear Order By  ReceiptMonth,ReceiptID,ReceiptYear DESC"
         Try
             dt = ListDataMember(pStrSQL, oConn)
             If dt.Rows.Count = 0 Then
