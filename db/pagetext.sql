@@ -3,8 +3,6 @@
 -- Captions avoid single quotes, backslashes and HTML characters: some are shown in alert('...'), some straight in HTML.
 
 -- 100: CardDetail2.aspx.vb, carddetail.aspx.vb, OrderDetail11.aspx.vb, orderdetail.aspx.vb, Prepaid.aspx.vb
--- Conflict, row 1: Prepaid reads it as RadioButton1 (list all prepaid cards); orderdetail and OrderDetail11 read it as
---   the label before the sale date (Label2 = row 1 & " : " & date). No one caption fits both; the radio button wins.
 -- Row 21 is a quantity header in orderdetail/OrderDetail11 (od.Amount) and the money Amount1 header in the two card
 --   history pages: "Amount" covers both.
 -- Row 20 closes carddetail (running total), CardDetail2 (the card current balance) and orderdetail (sum): "Total".
@@ -12,12 +10,12 @@
 --   col2 row 13 StaffName, col3 row 21 Amount1, col4 row 9 Total (running balance).
 INSERT INTO PageText (PageID, LangID, TextID, TextParamValue) VALUES
 (100,2,0,'Total'),            -- Prepaid: total row, CardNo column
-(100,2,1,'Show all'),         -- Prepaid: RadioButton1; orderdetail/OrderDetail11: Label2 before the date (conflict, see above)
+(100,2,1,'Show all'),         -- Prepaid: RadioButton1
 (100,2,2,'Search'),           -- Prepaid: RadioButton2 and btnShow
 (100,2,3,'Name'),             -- Prepaid: Label1 and grid col2 (full name); card history pages: Label7 (holder name)
-(100,2,4,'Last name'),        -- Prepaid: Label2, grid col3
+(100,2,4,'Mobile'),           -- Prepaid: Label2 (beside the mobile box), grid col3 (MemberMobile)
 (100,2,5,'Phone'),            -- Prepaid: Label3, grid col0
-(100,2,6,'Mobile'),           -- Prepaid: Label4
+(100,2,6,'Last name'),        -- Prepaid: Label4 (beside the last-name box)
 (100,2,7,'Member code'),      -- Prepaid: Label5, grid col4
 (100,2,8,'Card no'),          -- Prepaid: Label6, grid col1; card history pages: Label3 (card number)
 (100,2,9,'Balance'),          -- Prepaid: grid col5 (CurrentAmountMoney); card history pages: grid col4 (running total)
@@ -27,7 +25,7 @@ INSERT INTO PageText (PageID, LangID, TextID, TextParamValue) VALUES
 (100,2,13,'Staff'),           -- card history pages: grid col2
 (100,2,14,'(unused)'),
 (100,2,15,'Price'),           -- orderdetail/OrderDetail11: grid col2 (SalePrice)
-(100,2,16,'Date'),            -- card history pages: grid col1
+(100,2,16,'Date'),            -- card history pages: grid col1; orderdetail/OrderDetail11: Label2 before the sale date
 (100,2,17,'Find'),            -- Prepaid: btnSubmit1 (runs the search)
 (100,2,18,'(unused)'),
 (100,2,19,'(unused)'),
@@ -158,9 +156,9 @@ INSERT INTO PageText (PageID, LangID, TextID, TextParamValue) VALUES
 (108,2,1,'Show all'),         -- RadioButton1
 (108,2,2,'Search'),           -- RadioButton2 and btnSelect
 (108,2,3,'Name'),             -- Label1 and grid col2 (full name)
-(108,2,4,'Last name'),        -- Label2, grid col3
+(108,2,4,'Mobile'),           -- Label2 (beside the mobile box), grid col3 (MemberMobile)
 (108,2,5,'Phone'),            -- Label3, grid col0
-(108,2,6,'Mobile'),           -- Label4
+(108,2,6,'Last name'),        -- Label4 (beside the last-name box)
 (108,2,7,'Member code'),      -- Label5, grid col4
 (108,2,8,'Card no'),          -- Label6, grid col1
 (108,2,9,'Current amount'),   -- grid col5 (CurrentAmountMoney)
@@ -220,8 +218,8 @@ INSERT INTO PageText (PageID, LangID, TextID, TextParamValue) VALUES
 (111,2,12,'Total');           -- total row
 
 -- 112: VoidBill.aspx.vb, Detail.aspx.vb
--- Conflict, row 4: VoidBill uses it for Label3 and the receipt column of both grids; Detail writes it before the
---   receipt number (Label2) and also before the shop name (Label1). "Receipt no" fits all but Detail Label1.
+-- Row 4: VoidBill uses it for Label3 and the receipt column of both grids; Detail writes it before the receipt number
+--   (Label2). Row 2 is Detail's Label1, before the shop name.
 -- Detail grid: col0 row 23 ProductName, col1 row 24 Amount (the code comment says Discount Name, but the columns the
 --   code fills and sums are Amount, Price, DiscountPrice, SalePrice), col2-4 rows 20-22 Price, DiscountPrice, SalePrice.
 -- VoidBill DataGrid1: col0 ReceiptNo, col1 StaffName, col2-4 TotalPrice, DisCountPrice, SalePrice; DataGrid2 the
@@ -229,9 +227,9 @@ INSERT INTO PageText (PageID, LangID, TextID, TextParamValue) VALUES
 INSERT INTO PageText (PageID, LangID, TextID, TextParamValue) VALUES
 (112,2,0,'OK'),               -- VoidBill: btnOK
 (112,2,1,'Clear'),            -- VoidBill: btnCancel (clears the staff list)
-(112,2,2,'Shop'),             -- VoidBill: Label1
+(112,2,2,'Shop'),             -- VoidBill: Label1; Detail: Label1 (before the shop name)
 (112,2,3,'Date'),             -- VoidBill: Label2
-(112,2,4,'Receipt no'),       -- VoidBill: Label3, grid col0 of both grids; Detail: Label2 and Label1 (conflict, see above)
+(112,2,4,'Receipt no'),       -- VoidBill: Label3, grid col0 of both grids; Detail: Label2
 (112,2,5,'Staff'),            -- VoidBill: Label4 (ListBox1) and DataGrid1 col1
 (112,2,6,'From'),             -- VoidBill: Label5
 (112,2,7,'To'),               -- VoidBill: Label6

@@ -5,7 +5,8 @@
 -- Column beyond what the SQL names: MemberComment.CommentID (AUTO_INCREMENT key; the code inserts comments without an id).
 -- Dates compared with a bare 'yyyy-mm-dd' literal by "=" are DATE; columns set by NOW(), shown with a time, or
 -- bounded by "<= next day" are DATETIME. Numeric flags, statuses and amounts are NOT NULL DEFAULT 0; names that the
--- SQL passes to CONCAT(first,' ',last) are NOT NULL DEFAULT '' (CONCAT with a NULL gives NULL); other texts are NULL.
+-- SQL passes to CONCAT(first,' ',last) are NOT NULL DEFAULT '' (CONCAT with a NULL gives NULL), and so are the texts
+-- that a page puts straight into a label (a NULL there fails the page); other texts are NULL.
 
 -- ---------------------------------------------------------------- sales
 
@@ -200,7 +201,7 @@ CREATE TABLE SmartCardHistory (
 
 CREATE TABLE PrepaidCardInfo (
   CardID               INT NOT NULL,
-  CardNo               VARCHAR(50) NULL,
+  CardNo               VARCHAR(50) NOT NULL DEFAULT '',
   PayTypeID            INT NOT NULL DEFAULT 0,            -- 9 = prepaid card
   ProductLevelID       INT NOT NULL DEFAULT 0,
   MemberID             INT NOT NULL DEFAULT 0,            -- 0 or less = no member
@@ -251,7 +252,7 @@ CREATE TABLE VendorGroup (
 CREATE TABLE Vendors (
   VendorID             INT NOT NULL,
   VendorGroupID        INT NOT NULL DEFAULT 0,
-  VendorName           VARCHAR(200) NULL,
+  VendorName           VARCHAR(200) NOT NULL DEFAULT '',
   VendorFirstName      VARCHAR(100) NOT NULL DEFAULT '',
   VendorLastName       VARCHAR(100) NOT NULL DEFAULT '',
   VendorAddress1       VARCHAR(255) NULL,
@@ -259,8 +260,8 @@ CREATE TABLE Vendors (
   VendorCity           VARCHAR(100) NULL,
   VendorZipCode        VARCHAR(20) NULL,
   VendorProvince       INT NOT NULL DEFAULT 0,            -- Provinces.ProvinceID
-  VendorTelephone      VARCHAR(50) NULL,
-  VendorMobile         VARCHAR(50) NULL,
+  VendorTelephone      VARCHAR(50) NOT NULL DEFAULT '',
+  VendorMobile         VARCHAR(50) NOT NULL DEFAULT '',
   PRIMARY KEY (VendorID)
 );
 

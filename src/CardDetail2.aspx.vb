@@ -109,7 +109,7 @@ Public Class CardDetail2
         Else
             ' ExpireDate comes back as '' rather than NULL here, so the expiry label shows blank
             ' instead of "No Expire".
-            SQLSTR1 = "Select DISTINCT pf.CardNo,CurrentAmountMoney,amount,DATE_FORMAT(HistoryDateTime,'%d %b %Y')as HistoryDateTime,Transactionid, '' as ExpireDate,Computerid,  ph.Staffid, '' as StaffName,'Non Member' as mName  From PrepaidCardInfo pf, Members m, PrepaidCardHistory ph, Staffs st, Provinces pr Where(pf.Deleted = 0 And pf.PayTypeID = 9 And pf.MemberID <> 0) and pr.LangID = 2 and pf.CardID = " & ToSqlNumber(CardID) & " and pf.CardID = ph.CardID  and pf.PayTypeID = ph.PayTypeID  and ph.Staffid = st.Staffid"
+            SQLSTR1 = "Select DISTINCT ph.HistoryDateTime as HistoryTime,pf.CardNo,CurrentAmountMoney,amount,DATE_FORMAT(HistoryDateTime,'%d %b %Y')as HistoryDateTime,Transactionid, '' as ExpireDate,Computerid,  ph.Staffid, '' as StaffName,'Non Member' as mName  From PrepaidCardInfo pf, Members m, PrepaidCardHistory ph, Staffs st, Provinces pr Where(pf.Deleted = 0 And pf.PayTypeID = 9 And pf.MemberID <= 0) and pr.LangID = 2 and pf.CardID = " & ToSqlNumber(CardID) & " and pf.CardID = ph.CardID  and pf.PayTypeID = ph.PayTypeID  and ph.Staffid = st.Staffid"
         End If
 
         Try

@@ -10,10 +10,11 @@
 </Columns>
 </asp:DataGrid>
 <asp:TextBox id="TextBox1" runat="server" Visible="False" />
+</asp:Panel>
+<%-- The comment box stands outside the Panel: inside it, Mono starts the textarea with a tab. --%>
 <asp:Label id="Label1" runat="server" /><br>
 <asp:TextBox id="txtComment" runat="server" TextMode="MultiLine" Rows="4" Columns="50" /><br>
 <asp:Button id="btnInsert" runat="server" />
-</asp:Panel>
 </form>
 </body>
 </html>

@@ -63,7 +63,7 @@ Public Class Detail
             DataGrid1.FooterStyle.BackColor = Drawing.Color.FromArgb(CInt(color))
         End If
 
-        ' The labels below index this table by position (rows 4 and 20 to 24), so it must hold at
+        ' The labels below index this table by position (rows 2, 4 and 20 to 24), so it must hold at
         ' least 25 rows.
         textTable = getPageText.GetText(112, Session("LangID"), oConn)
 
@@ -105,7 +105,7 @@ Public Class Detail
         & "od.TransactionID = ot.TransactionID And " _
         & "od.TransactionID = odd.TransactionID And " _
         & "ot.TransactionID = odd.TransactionID " _
-        & "Group By od.TransactionID,od.ComputerID,odd.FoodID"
+        & "Group By od.TransactionID,od.ComputerID,od.OrderDetailID"
         Try
             dt = ListDataMember(pStrSQL, oconn)
             ' Exit Try still runs the Finally block, so the connection is closed on an empty
@@ -115,7 +115,7 @@ Public Class Detail
                 Exit Try
             End If
             ' Rows(0) exists here because the empty case has already left the Try.
-            Label1.Text = textTable.Rows(4)("TextParamValue") & " : " & dt.Rows(0)("ProductLevelName")
+            Label1.Text = textTable.Rows(2)("TextParamValue") & " : " & dt.Rows(0)("ProductLevelName")
             If dt.Rows.Count = 0 Then
                 DataGrid1.DataSource = dt
                 DataGrid1.DataBind()

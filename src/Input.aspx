@@ -19,7 +19,7 @@
 </Columns>
 </asp:DataGrid>
 </asp:Panel>
-<asp:Panel id="Panel1" runat="server">
+<%-- The appointment form stands outside Panel1: inside it, Mono starts the note box with a tab. --%>
 <table>
 <tr><td><asp:Label id="Label5" runat="server" /></td><td><asp:TextBox id="txtReTel" runat="server" /></td></tr>
 <tr><td><asp:Label id="Label6" runat="server" /></td><td><asp:TextBox id="txtSelectDate" runat="server" /> (d/m/yyyy)</td></tr>
@@ -27,6 +27,7 @@
 <tr><td><asp:Label id="Label8" runat="server" /></td><td><asp:TextBox id="txtNote" runat="server" TextMode="MultiLine" /></td></tr>
 <tr><td></td><td><asp:Button id="btnSave" runat="server" /></td></tr>
 </table>
+<asp:Panel id="Panel1" runat="server">
 <asp:DataGrid id="DataGrid1" runat="server" AutoGenerateColumns="False" HeaderStyle-ForeColor="White">
 <Columns>
 <asp:BoundColumn DataField="MemberCode" />

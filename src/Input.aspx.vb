@@ -405,7 +405,7 @@ Public Class input
 #Region "Preparing Time "
     Sub PrepareTime()
         DropDownList1.Items.Add("--")
-        For i As Integer = 1 To 24
+        For i As Integer = 1 To 23
             If i.ToString.Length = 1 Then
                 DropDownList1.Items.Add("0" & CStr(i))
             Else

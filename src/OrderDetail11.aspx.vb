@@ -87,14 +87,14 @@ Public Class OrderDetail11
         ' "0".
         TransactionID = ToSqlNumber(TransactionID)
         Computerid = ToSqlNumber(Computerid)
-        SQLSTR1 = "select DISTINCT pd.productname, FORMAT(od.amount,0) as amount, FORMAT(odis.SalePrice,2)as  SalePrice, DATE_FORMAT(ph.HistoryDateTime,'%d %b %Y')as HistoryDateTime from orderdetail od, prepaidcardhistory ph,products pd,orderdiscountdetail odis where od.transactionid = " & TransactionID & " And od.computerid = " & Computerid & " and od.transactionid = ph.transactionid And  od.computerid = ph.computerid  and od.productid = pd.productid and   od.transactionid = odis.transactionid and od.computerid = odis.computerid and od.OrderDetailID = odis.OrderDetailID"
+        SQLSTR1 = "select DISTINCT od.OrderDetailID,pd.productname, FORMAT(od.amount,0) as amount, FORMAT(odis.SalePrice,2)as  SalePrice, DATE_FORMAT(ph.HistoryDateTime,'%d %b %Y')as HistoryDateTime from orderdetail od, prepaidcardhistory ph,products pd,orderdiscountdetail odis where od.transactionid = " & TransactionID & " And od.computerid = " & Computerid & " and od.transactionid = ph.transactionid And  od.computerid = ph.computerid  and od.productid = pd.productid and   od.transactionid = odis.transactionid and od.computerid = odis.computerid and od.OrderDetailID = odis.OrderDetailID"
 
         If Session("LangID") = 1 Then
             ' UNION takes its column names from the first SELECT, so this negated discount lands
             ' in the SalePrice column.
-            SQLSTR11 = " select 'ส่วนลด ' as productname,'0' as amount ,FORMAT(-ot.otheramountdiscount,2) as otheramountdiscount,' ' as HistoryDateTime from orderdetail od, ordertransaction ot where od.transactionid = " & TransactionID & " And od.computerid = " & Computerid & " and od.transactionid = ot.transactionid and od.computerid = ot.computerid  and od.productsettype <> -1"
+            SQLSTR11 = " select 0 as OrderDetailID,'ส่วนลด ' as productname,'0' as amount ,FORMAT(-ot.otheramountdiscount,2) as otheramountdiscount,' ' as HistoryDateTime from orderdetail od, ordertransaction ot where od.transactionid = " & TransactionID & " And od.computerid = " & Computerid & " and od.transactionid = ot.transactionid and od.computerid = ot.computerid  and od.productsettype <> -1"
         Else
-            SQLSTR11 = " select 'Discount' as productname,'0' as amount ,FORMAT(-ot.otheramountdiscount,2) as otheramountdiscount,' ' as HistoryDateTime from orderdetail od, ordertransaction ot where od.transactionid = " & TransactionID & " And od.computerid = " & Computerid & " and od.transactionid = ot.transactionid and od.computerid = ot.computerid  and od.productsettype <> -1"
+            SQLSTR11 = " select 0 as OrderDetailID,'Discount' as productname,'0' as amount ,FORMAT(-ot.otheramountdiscount,2) as otheramountdiscount,' ' as HistoryDateTime from orderdetail od, ordertransaction ot where od.transactionid = " & TransactionID & " And od.computerid = " & Computerid & " and od.transactionid = ot.transactionid and od.computerid = ot.computerid  and od.productsettype <> -1"
         End If
 
         ' UNION removes duplicate rows. The discount select returns one row per order line, and
@@ -118,7 +118,7 @@ Public Class OrderDetail11
             dRow.Item("SalePrice") = Format(sum, "##,##0.00")
             dt.Rows.Add(dRow)
             ' Rows(0) always exists because the total row was just added.
-            Label2.Text = textTable.Rows(1).Item("TextParamValue") & " : " & dt.Rows(0).Item("HistoryDateTime")
+            Label2.Text = textTable.Rows(16).Item("TextParamValue") & " : " & dt.Rows(0).Item("HistoryDateTime")
             DataGrid1.DataSource = dt
 
             DataGrid1.DataBind()

@@ -69,16 +69,16 @@ Public Class Prepaid
         btnShow.Text = textTable.Rows(2).Item("TextParamValue") ' search
 
         Label1.Text = textTable.Rows(3).Item("TextParamValue") 'firstname
-        Label2.Text = textTable.Rows(4).Item("TextParamValue") 'lastname
+        Label2.Text = textTable.Rows(4).Item("TextParamValue") 'mobile
         Label3.Text = textTable.Rows(5).Item("TextParamValue") 'phone
-        Label4.Text = textTable.Rows(6).Item("TextParamValue") 'mobile
+        Label4.Text = textTable.Rows(6).Item("TextParamValue") 'lastname
         Label5.Text = textTable.Rows(7).Item("TextParamValue") 'code
         Label6.Text = textTable.Rows(8).Item("TextParamValue") 'card no
 
         DataGrid1.Columns(0).HeaderText = textTable.Rows(5).Item("TextParamValue") ' phone
         DataGrid1.Columns(1).HeaderText = textTable.Rows(8).Item("TextParamValue") ' card no
         DataGrid1.Columns(2).HeaderText = textTable.Rows(3).Item("TextParamValue") ' name
-        DataGrid1.Columns(3).HeaderText = textTable.Rows(4).Item("TextParamValue") 'last name
+        DataGrid1.Columns(3).HeaderText = textTable.Rows(4).Item("TextParamValue") 'mobile
         DataGrid1.Columns(4).HeaderText = textTable.Rows(7).Item("TextParamValue") ' code 
 
         DataGrid1.Columns(5).HeaderText = textTable.Rows(9).Item("TextParamValue") 'amount

@@ -331,11 +331,6 @@ Public Class SearchCriteria
 #Region "Sort"
     Public Sub pageDataGrid(ByVal source As Object, ByVal e As DataGridPageChangedEventArgs)
         DataGrid1.CurrentPageIndex = e.NewPageIndex
-        If Me.ViewState("OrderBy") = " ASC" Then
-            Me.ViewState("OrderBy") = " DESC"
-        Else
-            Me.ViewState("OrderBy") = " ASC"
-        End If
         mBindData(CStr(Me.ViewState("SortExprValue")), Me.ViewState("OrderBy"))
     End Sub
 

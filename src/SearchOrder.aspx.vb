@@ -372,11 +372,6 @@ Public Class SearchOrder
 
     Public Sub pageDataGrid(ByVal source As Object, ByVal e As DataGridPageChangedEventArgs)
         DataGrid1.CurrentPageIndex = e.NewPageIndex
-        If Me.ViewState("OrderBy") = " ASC" Then
-            Me.ViewState("OrderBy") = " DESC"
-        Else
-            Me.ViewState("OrderBy") = " ASC"
-        End If
         ' Needs SortExprValue from btnOK_Click or SortDataGrid, because ToString fails on Nothing.
         mBindData(Me.ViewState("SortExprValue").ToString, Me.ViewState("OrderBy"))
     End Sub

@@ -147,6 +147,7 @@ Public Class SessionReports
         Dim ddSum As Double, ddTotalPrice As Double, NetValue As Double, AmountSum2 As Double, strSumT As Double
         Dim MemberDiscount1 As Double, StaffDiscount1 As Double, CouponDiscount1 As Double, OtherPercentDiscount1 As Double
         Dim VoucherDiscount1 As Double, PricePromotionDiscount1 As Double, EachProductOtherDiscount1 As Double
+        Dim ServiceCharge1 As Double, sessionRows() As DataRow
         ' This check runs first so that unparseable date text stops the report before any query is
         ' built.
         If ChkDate() = "xxx" Then
@@ -169,9 +170,9 @@ Public Class SessionReports
         dt1.Columns.Add(New DataColumn("Amount", Type.GetType("System.String")))
         dt1.Columns.Add(New DataColumn("TotalPrice", Type.GetType("System.String")))
 
-        ' This gives one row per session of the shop for the date. Row i is read with the same index
-        ' as the session list, so both queries must list sessions in the same order.
-        Dim strCmdy As String = "Select SUM(ot.OtherAmountDiscount)as OtherAmountDiscount From Session ss,Ordertransaction ot Where ss.SessionID = ot.SessionID And ss.ComputerID = ot.CloseComputerID " & ChkDate() & ChkDropDownList() & " Group By ss.SessionDate,ss.SessionID"
+        ' This gives one row per session of the shop for the date that has bills: their other-amount discounts
+        ' and service charges. Each session finds its own row by SessionID and ComputerID.
+        Dim strCmdy As String = "Select ss.SessionID,ss.ComputerID,SUM(ot.OtherAmountDiscount)as OtherAmountDiscount,SUM(ot.ServiceCharge)as ServiceCharge From Session ss,Ordertransaction ot Where ss.SessionID = ot.SessionID And ss.ComputerID = ot.CloseComputerID " & ChkDate() & ChkDropDownList() & " Group By ss.SessionDate,ss.SessionID,ss.ComputerID"
         Try
             dt = SYNClass.ClassWeb.ListDataMember(strCmdT, oConn)
             ' Binding the empty result clears any report left in the grid from an earlier request.
@@ -183,6 +184,8 @@ Public Class SessionReports
 
             dt1a = SYNClass.ClassWeb.ListDataMember(strCmdy, oConn)
             For i = 0 To dt.Rows.Count - 1
+                dSumTotalPrice = 0 : MemberDiscount1 = 0 : StaffDiscount1 = 0 : CouponDiscount1 = 0 : OtherPercentDiscount1 = 0
+                VoucherDiscount1 = 0 : PricePromotionDiscount1 = 0 : EachProductOtherDiscount1 = 0
                 sCmd = "Select DISTINCT pg.ProductGroupName,pd.ProductDeptName,FORMAT(SUM(od.Amount),0)as Amount,"
                 sCmd = sCmd & "FORMAT(SUM(odd.totalPrice),2)as totalPrice,DATE_FORMAT(ss.OpenSessionDateTime,'%T')as OpenSessionDateTime,"
                 sCmd = sCmd & "DATE_FORMAT(ss.CloseSessionDateTime,'%T')as CloseSessionDateTime,cn.ComputerName,CONCAT(st.StaffFirstName,' ',st.StaffLastName)as StaffName,"
@@ -208,19 +211,18 @@ Public Class SessionReports
                 strCmdT = "Select FORMAT(SUM(pd.Amount),2)as Amount,pt.PayType,ot.ServiceCharge" _
                  & " From Session ss,OrderTransaction ot,PayDetail pd,PayType pt" _
                  & " Where " _
-                 & " ss.SessionID = " & dt.Rows(i)("SessionID") & ChkDate() _
+                 & " ss.SessionID = " & dt.Rows(i)("SessionID") & " And ss.ComputerID = " & dt.Rows(i)("ComputerID") & ChkDate() _
                  & " And ss.ComputerID = ot.CloseComputerID" _
                  & " And ss.SessionID = ot.SessionID" _
                  & " And pd.TransactionID = ot.TransactionID" _
                  & " And pd.ComputerID = ot.ComputerID" _
                  & " And pd.PaytypeID = pt.TypeID" _
                  & " Group By pt.PayType"
-                ' An opening float line appears only for a nonzero float. CInt rounds the amount
-                ' to a whole number first, so 150.75 is shown as 151.00.
+                ' An opening float line appears only for a nonzero float.
                 If Not (dt.Rows(i)("OpenSessionAmount") = 0) Then
                     dr1 = dt1.NewRow
                     dr1("ProductGroupName") = textTable.Rows(9)("TextParamValue")
-                    dr1("TotalPrice") = Format(CInt(dt.Rows(i)("OpenSessionAmount")), "##,##0.00")
+                    dr1("TotalPrice") = Format(CDbl(dt.Rows(i)("OpenSessionAmount")), "##,##0.00")
                     dt1.Rows.Add(dr1)
                 End If
 
@@ -241,19 +243,10 @@ Public Class SessionReports
                 dt02 = SYNClass.ClassWeb.ListDataMember(strCmdT, oConn)
                 strImg = ""
                 ' The department rows arrive sorted by group name, so rows of one group are
-                ' adjacent. The first row of each group adds a group total line. Later rows of the
-                ' same group add a department line only when PrintDeptForSession = 1, so the first
-                ' department of a group appears only inside its group total.
+                ' adjacent. The first row of each group adds a group total line. Every row, the
+                ' first of its group too, then adds a department line when PrintDeptForSession = 1.
                 For j = 0 To dt01.Rows.Count - 1
-                    If dt01.Rows(j)("ProductGroupName") = strImg Then
-                        If dt01.Rows(j)("PrintDeptForSession") = 1 Then
-                            dr1 = dt1.NewRow
-                            dr1("ProductGroupName") = "<li>" & dt01.Rows(j)("ProductDeptName") & "</li>"
-                            dr1("Amount") = dt01.Rows(j)("Amount")
-                            dr1("TotalPrice") = dt01.Rows(j)("TotalPrice")
-                            dt1.Rows.Add(dr1)
-                        End If
-                    Else
+                    If dt01.Rows(j)("ProductGroupName") <> strImg Then
                         strSum = 0
                         strSumT = 0
                         dSumTotalPrice = 0
@@ -261,6 +254,7 @@ Public Class SessionReports
                         MoneySum = 0
                         PricePromotionDiscount1 = 0
                         StaffDiscount1 = 0
+                        CouponDiscount1 = 0
                         VoucherDiscount1 = 0
                         OtherPercentDiscount1 = 0
                         EachProductOtherDiscount1 = 0
@@ -285,15 +279,22 @@ Public Class SessionReports
 
                             MemberDiscount1 = MemberDiscount1 + dt01.Rows(k)("MemberDiscount")
                             StaffDiscount1 = StaffDiscount1 + dt01.Rows(k)("StaffDiscount")
-                            CouponDiscount1 = dt01.Rows(k)("CouponDiscount")
-                            OtherPercentDiscount1 = dt01.Rows(k)("OtherPercentDiscount")
-                            VoucherDiscount1 = dt01.Rows(k)("VoucherDiscount")
-                            PricePromotionDiscount1 = dt01.Rows(k)("PricePromotionDiscount")
-                            EachProductOtherDiscount1 = dt01.Rows(k)("EachProductOtherDiscount")
+                            CouponDiscount1 = CouponDiscount1 + dt01.Rows(k)("CouponDiscount")
+                            OtherPercentDiscount1 = OtherPercentDiscount1 + dt01.Rows(k)("OtherPercentDiscount")
+                            VoucherDiscount1 = VoucherDiscount1 + dt01.Rows(k)("VoucherDiscount")
+                            PricePromotionDiscount1 = PricePromotionDiscount1 + dt01.Rows(k)("PricePromotionDiscount")
+                            EachProductOtherDiscount1 = EachProductOtherDiscount1 + dt01.Rows(k)("EachProductOtherDiscount")
                         Next
                         ' Group quantities are shown without decimals and prices with two.
                         dr1("Amount") = Format(strSum, "##,##0")
                         dr1("TotalPrice") = Format(strSumT, "##,##0.00")
+                        dt1.Rows.Add(dr1)
+                    End If
+                    If dt01.Rows(j)("PrintDeptForSession") = 1 Then
+                        dr1 = dt1.NewRow
+                        dr1("ProductGroupName") = "<li>" & dt01.Rows(j)("ProductDeptName") & "</li>"
+                        dr1("Amount") = dt01.Rows(j)("Amount")
+                        dr1("TotalPrice") = dt01.Rows(j)("TotalPrice")
                         dt1.Rows.Add(dr1)
                     End If
                 Next
@@ -302,18 +303,22 @@ Public Class SessionReports
                 dt1.Rows.Add(dr1)
 
                 MoneySum = MemberDiscount1
-                AmountSum2 = dt1a.Rows(i)("OtherAmountDiscount")
+                sessionRows = dt1a.Select("SessionID = " & dt.Rows(i)("SessionID") & " And ComputerID = " & dt.Rows(i)("ComputerID"))
+                AmountSum2 = 0 : ServiceCharge1 = 0
+                If sessionRows.Length > 0 Then
+                    AmountSum2 = sessionRows(0)("OtherAmountDiscount")
+                    ServiceCharge1 = sessionRows(0)("ServiceCharge")
+                End If
                 StaffDiscount1 = StaffDiscount1
                 CouponDiscount1 = CouponDiscount1
                 OtherPercentDiscount1 = OtherPercentDiscount1
                 VoucherDiscount1 = VoucherDiscount1
                 PricePromotionDiscount1 = PricePromotionDiscount1
                 EachProductOtherDiscount1 = EachProductOtherDiscount1
-                If Not (dt02.Rows(0)("ServiceCharge") = 0) Then
+                If Not (ServiceCharge1 = 0) Then
                     ' Net is gross minus every discount and the other-amount discount, plus the
-                    ' service charge rounded by CInt. For example, 35.00 - 3.00 - 2.00 + 5 gives
-                    ' 35.00.
-                    NetValue = dSumTotalPrice - MoneySum - AmountSum2 - StaffDiscount1 - CouponDiscount1 - OtherPercentDiscount1 - VoucherDiscount1 - PricePromotionDiscount1 - EachProductOtherDiscount1 + CInt(dt02.Rows(0)("ServiceCharge"))
+                    ' service charge. For example, 35.00 - 3.00 - 2.00 + 5.00 gives 35.00.
+                    NetValue = dSumTotalPrice - MoneySum - AmountSum2 - StaffDiscount1 - CouponDiscount1 - OtherPercentDiscount1 - VoucherDiscount1 - PricePromotionDiscount1 - EachProductOtherDiscount1 + ServiceCharge1
                 Else
                     NetValue = dSumTotalPrice - MoneySum - AmountSum2 - StaffDiscount1 - CouponDiscount1 - OtherPercentDiscount1 - VoucherDiscount1 - PricePromotionDiscount1 - EachProductOtherDiscount1
                 End If
@@ -382,10 +387,10 @@ Public Class SessionReports
                     dt1.Rows.Add(dr1)
                 End If
 
-                If Not (dt02.Rows(0)("ServiceCharge") = 0) Then
+                If Not (ServiceCharge1 = 0) Then
                     dr1 = dt1.NewRow
                     dr1("ProductGroupName") = "Severice Change"
-                    dr1("TotalPrice") = Format(CInt(dt02.Rows(0)("ServiceCharge")), "##,##0.00")
+                    dr1("TotalPrice") = Format(ServiceCharge1, "##,##0.00")
                     dt1.Rows.Add(dr1)
                 End If
 
@@ -401,7 +406,7 @@ Public Class SessionReports
                 Dim TotalCashOpen(10) As Double, SumCashOpen As Double
                 ' Cash is net takings plus the opening float. For example, a net of 35.00 with a
                 ' float of 100 gives 135.00.
-                SumCashOpen = NetValue + CInt(dt.Rows(i)("OpenSessionAmount"))
+                SumCashOpen = NetValue + CDbl(dt.Rows(i)("OpenSessionAmount"))
 
                 If SumCashOpen <> 0 Then
                     dr1 = dt1.NewRow
@@ -418,12 +423,11 @@ Public Class SessionReports
                 dr1 = dt1.NewRow
                 dr1("ProductLevelName") = textTable.Rows(14)("TextParamValue")
                 dt1.Rows.Add(dr1)
-                ' This adds one line per payment type. CInt rounds each amount to a whole number
-                ' before formatting.
+                ' This adds one line per payment type.
                 For f = 0 To dt02.Rows.Count - 1
                     dr1 = dt1.NewRow
                     dr1("ProductGroupName") = dt02.Rows(f)("PayType")
-                    dr1("TotalPrice") = Format(CInt(dt02.Rows(f)("Amount")), "##,##0.00")
+                    dr1("TotalPrice") = Format(CDbl(dt02.Rows(f)("Amount")), "##,##0.00")
                     dt1.Rows.Add(dr1)
                 Next
                 ' Two blank rows separate one session's block from the next.

@@ -132,10 +132,7 @@ Public Class SmartCard
             DisableTextBox()
             Panel1.Visible = True
 
-            mString = "Select pf.CardID, FORMAT(CurrentAmountMoney,2) as CurrentAmountMoney, DATE_FORMAT(ExpireDate,'%d %b %Y') as ExpireDate" &
-                      ", pf.MemberID,CONCAT(MemberFirstName, ' ', MemberLastName) as FirstName, m.MemberTelephone,m.MemberMobile, m.MemberCode" &
-                      ", FORMAT(SUM(c.Amount),2) As RemainingAmount From (SmartCardInfo  pf, Members m) left outer join SmartCardHistory c on pf.CardID=c.CardID" &
-                      " AND pf.ProductLevelID=c.ProductLevelID Where(pf.Deleted = 0 And pf.MemberID = m.MemberID And pf.MemberID <> 0) Group By pf.CardID"
+            mString = ShowAllSql()
             myBindData(mString)
 
         Else 'Not select Radio
@@ -247,19 +244,27 @@ Public Class SmartCard
             myBindData(mString)
         Else
             Panel1.Visible = True
-            mString = "Select pf.CardID,  FORMAT(CurrentAmountMoney,2) as CurrentAmountMoney, DATE_FORMAT(ExpireDate,'%d %b %Y')as ExpireDate" &
-                      ", pf.MemberID, CONCAT(m.MemberFirstName, ' ', m.MemberLastName) as FirstName, m.MemberTelephone, m.MemberMobile" &
-                      ", m.MemberCode, FORMAT(SUM(c.Amount),2) As RemainingAmount From (SmartCardInfo  pf, Members m) left outer join" &
-                      " SmartCardHistory c on pf.CardID=c.CardID AND pf.ProductLevelID=c.ProductLevelID Where(pf.Deleted = 0 And pf.MemberID = m.MemberID" &
-                      " And pf.MemberID <> 0)"
-
-            mString = mString & " UNION Select pf.CardID, FORMAT(CurrentAmountMoney,2) as CurrentAmountMoney, '' as ExpireDate" &
-                      ", 'xxx' as MemberID,CONCAT('NoMember', ' ', ' ') as FirstName, 'xxx' as MemberTelephone,'xxx' as MemberMobile,'xxx' as MemberCode, FORMAT(SUM(c.Amount),2) As RemainingAmount From (SmartCardInfo  pf, Members m) left outer join SmartCardHistory c on pf.CardID=c.CardID" &
-                      " AND pf.ProductLevelID=c.ProductLevelID Where(pf.Deleted = 0 And pf.MemberID = m.MemberID And pf.MemberID <> 0) Group By pf.CardID"
+            mString = ShowAllSql()
 
             myBindData(mString)
         End If
     End Sub
+
+    ' "Show all", on every page of the grid: the member cards, then the cards with no member (MemberID 0 or less),
+    ' each once with its own remaining amount.
+    Function ShowAllSql() As String
+        Dim mString As String
+        mString = "Select pf.CardID,  FORMAT(CurrentAmountMoney,2) as CurrentAmountMoney, DATE_FORMAT(ExpireDate,'%d %b %Y')as ExpireDate" &
+                  ", pf.MemberID, CONCAT(m.MemberFirstName, ' ', m.MemberLastName) as FirstName, m.MemberTelephone, m.MemberMobile" &
+                  ", m.MemberCode, FORMAT(SUM(c.Amount),2) As RemainingAmount From (SmartCardInfo  pf, Members m) left outer join" &
+                  " SmartCardHistory c on pf.CardID=c.CardID AND pf.ProductLevelID=c.ProductLevelID Where(pf.Deleted = 0 And pf.MemberID = m.MemberID" &
+                  " And pf.MemberID <> 0) Group By pf.CardID"
+
+        mString = mString & " UNION Select pf.CardID, FORMAT(CurrentAmountMoney,2) as CurrentAmountMoney, '' as ExpireDate" &
+                  ", 'xxx' as MemberID,CONCAT('NoMember', ' ', ' ') as FirstName, 'xxx' as MemberTelephone,'xxx' as MemberMobile,'xxx' as MemberCode, FORMAT(SUM(c.Amount),2) As RemainingAmount From SmartCardInfo  pf left outer join SmartCardHistory c on pf.CardID=c.CardID" &
+                  " AND pf.ProductLevelID=c.ProductLevelID Where(pf.Deleted = 0 And pf.MemberID <= 0) Group By pf.CardID"
+        Return mString
+    End Function
 
 #End Region
 End Class

@@ -56,12 +56,12 @@ Public Class Transaction2
         Dim dblSum As Double
         Dim dblSum2 As Double
         Dim wClass As SYNClass.ClassWeb = New SYNClass.ClassWeb
-        strSQL = "select DISTINCT pd.ProductName,FORMAT(ot.SalePrice,2) as SalePrice, FORMAT(od.Amount,0) as Amount,TotalRetailPrice" & _
+        strSQL = "select DISTINCT od.OrderDetailID,pd.ProductName,FORMAT(ot.SalePrice,2) as SalePrice, FORMAT(od.Amount,0) as Amount,TotalRetailPrice" & _
                  " from orderdetail od,OrderDiscountDetail ot,Products pd,PayDetail pt where od.productsettype <> -1 and (od.transactionid = " & QueryNumber("TransactionID") & _
                  " And od.ComputerID = " & QueryNumber("ComputerID") & _
                  ") and od.TransactionID = ot.TransactionID and od.ComputerID = ot.ComputerID" & _
                  " and od.ProductID = pd.ProductID and  od.TransactionID = pt.TransactionID and od.ComputerID = pt.ComputerID and od.orderdetailid = ot.orderdetailid"
-        strSQL2 = " select DISTINCT py.PayType,FORMAT(pt.Amount,2)as Amount,FORMAT(ot.OtherAmountDiscount,2)as OtherAmountDiscount from PayDetail pt,PayType py,OrderTransaction ot " & _
+        strSQL2 = " select DISTINCT pt.PayDetailID,py.PayType,FORMAT(pt.Amount,2)as Amount,FORMAT(ot.OtherAmountDiscount,2)as OtherAmountDiscount from PayDetail pt,PayType py,OrderTransaction ot " & _
                   " where(pt.transactionid = " & QueryNumber("TransactionID") & _
                   " And pt.ComputerID = " & QueryNumber("ComputerID") & _
                   ") and pt.PayTypeID = py.TypeID and pt.transactionid = ot.transactionid and pt.ComputerID = ot.ComputerID"

@@ -89,9 +89,9 @@ Public Class CardDetail
                     "Where(pf.Deleted = 0 And pf.MemberID <> 0) and m.MemberID = '" & safeMemberID & "' and pf.CardID = " & safeCardID & ""
             strSQL += " AND pf.MemberID = m.MemberID   and pf.CardID = ph.CardID  and ph.Staffid = st.Staffid"
         Else
-            strSQL = "Select DISTINCT CurrentAmountMoney,amount,DATE_FORMAT(HistoryDateTime,'%d %b %Y')as HistoryDateTime,Transactionid, '' as ExpireDate,Computerid,  " & _
+            strSQL = "Select DISTINCT ph.HistoryDateTime as HistoryTime,CurrentAmountMoney,amount,DATE_FORMAT(HistoryDateTime,'%d %b %Y')as HistoryDateTime,Transactionid, '' as ExpireDate,Computerid,  " & _
                 "ph.Staffid, '' as StaffName,'Non Member' as mName  From SmartCardInfo pf, Members m, SmartCardHistory ph, " & _
-                "Staffs st, Provinces pr Where(pf.Deleted = 0 And pf.MemberID <> 0) and pr.LangID = 2 and pf.CardID = " & safeCardID & ""
+                "Staffs st, Provinces pr Where(pf.Deleted = 0 And pf.MemberID <= 0) and pr.LangID = 2 and pf.CardID = " & safeCardID & ""
             strSQL += " and pf.CardID = ph.CardID and ph.Staffid = st.Staffid"
         End If
         Try

@@ -78,7 +78,7 @@ Public Class OrderDetail
         Dim strSQL, strSQL1 As String
         ' FORMAT returns text with thousands separators, so SalePrice arrives as strings such as
         ' "1,234.50".
-        strSQL = "select DISTINCT pd.productname, FORMAT(od.amount,0) as amount, FORMAT(odis.SalePrice,2)as  SalePrice," & _
+        strSQL = "select DISTINCT od.OrderDetailID,pd.productname, FORMAT(od.amount,0) as amount, FORMAT(odis.SalePrice,2)as  SalePrice," & _
         " DATE_FORMAT(ph.HistoryDateTime,'%d %b %Y')as HistoryDateTime from orderdetail od, SmartCardhistory ph,products pd,orderdiscountdetail odis where " & _
         "od.transactionid = " & safeTransactionID & " And od.computerid = " & safeComputerID
         strSQL += " and od.transactionid = ph.transactionid And " & _
@@ -86,11 +86,11 @@ Public Class OrderDetail
          "  od.transactionid = odis.transactionid and od.computerid = odis.computerid and od.OrderDetailID = odis.OrderDetailID"
         ' Language 1 gets its own discount label, and every other language uses "Discount".
         If Session("LangID") = 1 Then
-            strSQL1 = " select 'ส่วนลด ' as productname,'0' as amount ,FORMAT(-ot.otheramountdiscount,2) as otheramountdiscount,' ' as HistoryDateTime from orderdetail od, ordertransaction ot where " & _
+            strSQL1 = " select 0 as OrderDetailID,'ส่วนลด ' as productname,'0' as amount ,FORMAT(-ot.otheramountdiscount,2) as otheramountdiscount,' ' as HistoryDateTime from orderdetail od, ordertransaction ot where " & _
                    "od.transactionid = " & safeTransactionID & " And od.computerid = " & safeComputerID & " and od.transactionid = ot.transactionid and od.computerid = ot.computerid  and od.productsettype <> -1"
 
         Else
-            strSQL1 = " select 'Discount' as productname,'0' as amount ,FORMAT(-ot.otheramountdiscount,2) as otheramountdiscount,' ' as HistoryDateTime from orderdetail od, ordertransaction ot where" & _
+            strSQL1 = " select 0 as OrderDetailID,'Discount' as productname,'0' as amount ,FORMAT(-ot.otheramountdiscount,2) as otheramountdiscount,' ' as HistoryDateTime from orderdetail od, ordertransaction ot where" & _
                   " od.transactionid = " & safeTransactionID & _
                   " And od.computerid = " & safeComputerID & " and od.transactionid = ot.transactionid and od.computerid = ot.computerid  and od.productsettype <> -1"
         End If
@@ -118,7 +118,7 @@ Public Class OrderDetail
             dt.Rows.Add(drt)
             ' The date comes from whichever row is first, and the discount row holds a single
             ' space in this column.
-            Label2.Text = textTable.Rows(1).Item("TextParamValue") & " : " & dt.Rows(0).Item("HistoryDateTime")
+            Label2.Text = textTable.Rows(16).Item("TextParamValue") & " : " & dt.Rows(0).Item("HistoryDateTime")
             DataGrid1.DataSource = dt
             DataGrid1.DataBind()
 

@@ -68,7 +68,7 @@ Public Class BankDetail
         sDateStart = Session.Item("txtSelectStart")
         sDateEnd = Session.Item("txtSelectEnd")
 
-        Dim sWhere As String = "Select DISTINCT pd.TransactionID,pd.ComputerID,bn.BankName,FORMAT(pd.Amount,2)as Amount From PayDetail pd,BankName bn,CreditCardType cct,OrderTransaction ot Where (pd.PayTypeID = 2 And ot.TransactionStatusID = 2) and cct.CreditCardType = '" & EscapeSql(pCardType) & "' and bn.BankName = '" & EscapeSql(pBankName) & "'"
+        Dim sWhere As String = "Select DISTINCT pd.PayDetailID,pd.TransactionID,pd.ComputerID,bn.BankName,FORMAT(pd.Amount,2)as Amount From PayDetail pd,BankName bn,CreditCardType cct,OrderTransaction ot Where (pd.PayTypeID = 2 And ot.TransactionStatusID = 2) and cct.CreditCardType = '" & EscapeSql(pCardType) & "' and bn.BankName = '" & EscapeSql(pBankName) & "'"
         Dim sGroup As String = " and pd.TransactionID = ot.TransactionID  and pd.ComputerID = ot.ComputerID and pd.CreditCardType = cct.CCTypeID and pd.BankName = bn.BankNameID"
         ' Exactly one of these four branches runs, and each appends sGroup, which holds the join
         ' conditions; without it the four tables would be cross-joined.

@@ -58,7 +58,10 @@ Public Class AppointmentTests
 
     <Fact>
     Public Sub InputRefusesMissingOrBadFieldsAndWritesNothing()
-        Dim last = Unique()
+        Dim last = Unique(), form As New Browser
+        form.Open("Input.aspx")
+        Assert.Contains(">23</option>", form.Html)
+        Assert.DoesNotContain(">24</option>", form.Html)
         Dim cases = {({"txtNote", ""}, "Please enter a note"), ({"txtName", ""}, "Please enter a first name"),
                      ({"txtLast", ""}, "Please enter a last name"), ({"txtSelectDate", ""}, "Please enter a date"),
                      ({"txtSelectDate", "31/2/2026"}, "Invalid date"), ({"txtTime", "75"}, "Minutes must be 0 to 59")}
@@ -119,6 +122,21 @@ Public Class AppointmentTests
         Dim range = SearchByLast("Sipsuk-Ten", "txtSelectDateStart", "10/3/2026", "txtSelectDateEnd", "1/1/2026")
         Assert.Contains("alert('Invalid date')", range.Html)
         Assert.DoesNotContain("AppointmentID=1000'", range.Html)
+    End Sub
+
+    <Fact>
+    Public Sub NoteBoxesStartEmptyAndAreNotSavedUntouched()
+        Dim page As New Browser
+        page.Open("Input.aspx?MemberID=1001")
+        Assert.Matches("<textarea [^>]*name=""txtNote""[^>]*>\r?\n?</textarea>", page.Html)
+        page.Post("txtLast", Unique(), "txtSelectDate", "20/12/2026", "btnSave", "Save")
+        Assert.Contains("alert('Please enter a note')", page.Html)
+        page.Open("Comment.aspx?AppointmentID=1001")
+        Dim count = Regex.Matches(page.Text, "No\. \d").Count
+        Assert.Matches("<textarea [^>]*name=""txtComment""[^>]*>\r?\n?</textarea>", page.Html)
+        page.Post("btnInsert", "Save")
+        page.Open("Comment.aspx?AppointmentID=1001")
+        Assert.Equal(count, Regex.Matches(page.Text, "No\. \d").Count)
     End Sub
 
     <Fact>

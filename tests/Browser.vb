@@ -40,6 +40,13 @@ Public Class Browser
         Return Html
     End Function
 
+    ' Follows a postback link (a grid's pager or sort link) by the text it shows, e.g. "&gt;" for the next page.
+    Public Function Click(linkText As String) As String
+        Dim link = Regex.Match(Html, "__doPostBack\(&#39;([^&]+)&#39;,&#39;&#39;\)""[^>]*>" & Regex.Escape(linkText) & "<")
+        Assert.True(link.Success, "no link " & linkText)
+        Return PostBack(link.Groups(1).Value)
+    End Function
+
     Private Function FormFields() As List(Of KeyValuePair(Of String, String))
         Dim form As New List(Of KeyValuePair(Of String, String))
         For Each tag As Match In Regex.Matches(Html, "<input\b[^>]*>", RegexOptions.IgnoreCase)
@@ -59,7 +66,9 @@ Public Class Browser
             Next
         Next
         For Each area As Match In Regex.Matches(Html, "<textarea\b([^>]*)>(.*?)</textarea>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-            form.Add(New KeyValuePair(Of String, String)(Attribute(area.Groups(1).Value, "name"), WebUtility.HtmlDecode(area.Groups(2).Value)))
+            ' A browser drops the line break that opens a textarea's text.
+            Dim text = Regex.Replace(area.Groups(2).Value, "^\r?\n", "")
+            form.Add(New KeyValuePair(Of String, String)(Attribute(area.Groups(1).Value, "name"), WebUtility.HtmlDecode(text)))
         Next
         Return form
     End Function

@@ -1,4 +1,5 @@
-' Jobs 17-20: the smart-card and prepaid-card lists and their top-up reports (data: data/07-cards.sql).
+' Jobs 17-20: the smart-card and prepaid-card lists and their top-up reports (data: data/07-cards.sql; more
+' cards in data/13-equal-rows.sql and data/15-smartcards.sql).
 Public Class CardReportTests
     Private Shared Function Fill(page As String, ParamArray fields() As String) As Browser
         Dim b As New Browser
@@ -23,8 +24,38 @@ Public Class CardReportTests
         page.Post("btnSelect", "Search")
         Assert.Contains("02-700-0001 700 Ratree Chanta 081-700-0001 M-700 1,500.00 1,300.00 30 Jun 2027", page.Text)
         Assert.Contains("02-700-0002 701 Wichai Boonmee 081-700-0002 M-701 1,750.00 1,750.00 31 Mar 2027", page.Text)
-        Assert.DoesNotContain("CardID=702&", page.Html)
         Assert.Contains("Smart card history", Follow(page, "CardDetail.aspx?CardID=700&MemberID=700").Text)
+    End Sub
+
+    <Fact>
+    Public Sub SmartCardShowAllListsEveryCardOnceAcrossPages()
+        Dim page As New Browser
+        page.Open("SmartCard.aspx")
+        page.Post("btnSelect", "Search")
+        Dim links = Regex.Matches(page.Html, "CardDetail\.aspx\?CardID=(\d+)&MemberID=(\w+)").Cast(Of Match).ToList()
+        page.Click("&gt;")
+        Assert.Contains("02-715-1507 1507 Card Holder1507 081-715-1507 M-1507 800.00 800.00", page.Text)
+        Assert.Contains("xxx 702 NoMember xxx xxx 300.00 300.00", page.Text)
+        Assert.Contains("Name Non Member Card no 702", Follow(page, "CardDetail.aspx?CardID=702&MemberID=xxx").Text)
+        links.AddRange(Regex.Matches(page.Html, "CardDetail\.aspx\?CardID=(\d+)&MemberID=(\w+)").Cast(Of Match))
+        Dim cards = links.Select(Function(m) m.Groups(1).Value & ":" & m.Groups(2).Value).ToList()
+        For Each card In {"400:400", "700:700", "701:701", "1500:1500", "1507:1507", "401:xxx", "702:xxx", "1300:xxx"}
+            Assert.Equal(1, cards.Where(Function(c) c = card).Count())
+        Next
+        Assert.Equal(cards.Count, cards.Distinct().Count())
+        Assert.DoesNotContain("1508", String.Join(" ", cards))
+    End Sub
+
+    <Fact>
+    Public Sub CardListsNameTheirColumnsAndSearchBoxes()
+        For Each list In {"SmartCard.aspx", "Prepaid.aspx"}
+            Dim page As New Browser
+            page.Open(list)
+            Assert.Contains(">Mobile</span></td><td><input type=""text"" name=""txtByMoBile""", page.Html)
+            Assert.Contains(">Last name</span></td><td><input type=""text"" name=""txtByLastName""", page.Html)
+            page.Post(If(list = "SmartCard.aspx", "btnSelect", "btnShow"), "Search")
+            Assert.Contains("Phone Card no Name Mobile Member code", page.Text)
+        Next
     End Sub
 
     <Fact>
@@ -50,6 +81,9 @@ Public Class CardReportTests
         Dim detail = Follow(page, "CardDetail2.aspx?CardID=700&MemberID=700")
         Assert.Contains("Ratree Chanta Card no P-700", detail.Text)
         Assert.Contains("Non Member Card no P-701", Follow(page, "CardDetail2.aspx?CardID=701&MemberID=xxx").Text)
+        Assert.Contains("xxx PP-1500 NoMember xxx xxx 450.00", page.Text)
+        Assert.Matches("Non Member Card no PP-1500 .* Top-up 02 May 2026 450.00 450.00 Total \d\d \w{3} \d{4} 450.00",
+                       Follow(page, "CardDetail2.aspx?CardID=1500&MemberID=xxx").Text)
     End Sub
 
     <Fact>

@@ -1,5 +1,5 @@
 ' Jobs 2-7, 9, 10: receipts, card-sale items, bill detail, card histories, pay and bank details
-' (data: data/04-drilldown.sql).
+' (data: data/04-drilldown.sql; rows equal in every shown column: data/13-equal-rows.sql).
 Public Class DrillDownTests
     Private Shared Function Show(url As String) As Browser
         Dim page As New Browser
@@ -34,7 +34,7 @@ Public Class DrillDownTests
     Public Sub SmartCardSaleShowsItemsDateDiscountAndTotal()
         Dim page = Show("orderdetail.aspx?TransactionID=402&ComputerID=1")
         Assert.Contains("Receipt no : RC042026/0402", page.Text)
-        Assert.Contains(": 05 Apr 2026", page.Text)
+        Assert.Contains("Date : 05 Apr 2026", page.Text)
         Assert.Contains("Body Wrap 1 1,500.00 Foot Scrub 1 200.00 Discount 0 -100.00 Total 1,600.00", page.Text)
     End Sub
 
@@ -42,15 +42,14 @@ Public Class DrillDownTests
     Public Sub PrepaidSaleShowsItemsDateDiscountAndTotal()
         Dim page = Show("OrderDetail11.aspx?TransactionID=403&ComputerID=1")
         Assert.Contains("Receipt no : RC042026/0403", page.Text)
-        Assert.Contains(": 07 Apr 2026", page.Text)
+        Assert.Contains("Date : 07 Apr 2026", page.Text)
         Assert.Contains("Facial 2 1,800.00 Discount 0 -80.00 Total 1,720.00", page.Text)
     End Sub
 
     <Fact>
     Public Sub BillShowsRegularPriceDiscountNettAndSummary()
         Dim page = Show("Detail.aspx?TransactionID=400&ComputerID=1")
-        Assert.Contains("Spa Silom", page.Text)
-        Assert.Contains("Receipt no : RC042026/0400", page.Text)
+        Assert.Contains("Shop : Spa Silom Receipt no : RC042026/0400", page.Text)
         Assert.Contains("Hot Stone 90 min 1 1,800.00 180.00 1,620.00", page.Text)
         Assert.Contains("Foot Scrub 2 200.00 0.00 400.00", page.Text)
         Assert.Contains("Summary 3.00 2,000.00 180.00 2,020.00", page.Text)
@@ -119,6 +118,46 @@ Public Class DrillDownTests
         Dim page = Show("reportBankDetail.aspx?CreditCardType=Visa%20Gold&BankName=Lotus%20Bank")
         Assert.Contains("Card type : Visa Gold Bank : Lotus Bank", page.Text)
         Assert.Contains("RC042026/0400 970.00 RC042026/0406 1,250.00 Total 2,220.00", page.Text)
+    End Sub
+
+    <Fact>
+    Public Sub ReceiptsKeepEqualLinesAndEqualPayments()
+        Dim lines = "Hot Oil 60 min 1 750.00 Hot Oil 60 min 1 750.00 Total"
+        Assert.Contains(lines & " 2 1,500.00 Payment By Credit Card 750.00 Payment By Credit Card 750.00",
+                        Show("Transaction.aspx?TransactionID=1300&ComputerID=1").Text)
+        Assert.Contains(lines & " 1,500.00 Paid by Credit Card 750.00 Paid by Credit Card 750.00",
+                        Show("Transaction2.aspx?TransactionID=1300&ComputerID=1").Text)
+    End Sub
+
+    <Fact>
+    Public Sub CardSalesKeepEqualLines()
+        Assert.Contains("Hot Oil 60 min 1 225.00 Hot Oil 60 min 1 225.00 Discount 0 0.00 Total 450.00",
+                        Show("orderdetail.aspx?TransactionID=1301&ComputerID=1").Text)
+        Assert.Contains("Hot Oil 60 min 1 375.00 Hot Oil 60 min 1 375.00 Discount 0 0.00 Total 750.00",
+                        Show("OrderDetail11.aspx?TransactionID=1302&ComputerID=1").Text)
+    End Sub
+
+    <Fact>
+    Public Sub BillDetailKeepsEqualLines()
+        Dim page = Show("Detail.aspx?TransactionID=1300&ComputerID=1")
+        Assert.Contains("Hot Oil 60 min 1 750.00 0.00 750.00 Hot Oil 60 min 1 750.00 0.00 750.00 Summary 2.00 1,500.00 0.00 1,500.00", page.Text)
+    End Sub
+
+    <Fact>
+    Public Sub CardHistoriesKeepEqualTopUps()
+        Dim page = Show("CardDetail.aspx?CardID=1300&MemberID=xxx")
+        Assert.Contains("3 records found", page.Text)
+        Assert.Contains("Top-up 01 Jun 2026 300.00 300.00 Top-up 01 Jun 2026 300.00 600.00 RC062026/1301 03 Jun 2026 (450.00) 150.00", page.Text)
+        Assert.Matches("Total \d\d \w{3} \d{4} 150.00", page.Text)
+        page = Show("CardDetail2.aspx?CardID=1300&MemberID=xxx")
+        Assert.Contains("3 records found", page.Text)
+        Assert.Contains("Top-up 01 Jun 2026 400.00 400.00 Top-up 01 Jun 2026 400.00 800.00 RC062026/1302 04 Jun 2026 (750.00) 50.00", page.Text)
+    End Sub
+
+    <Fact>
+    Public Sub BankDetailKeepsEqualPayments()
+        Dim page = Show("reportBankDetail.aspx?CreditCardType=Twin%20Card&BankName=Twin%20Bank")
+        Assert.Contains("RC062026/1300 750.00 RC062026/1300 750.00 Total 1,500.00", page.Text)
     End Sub
 
     <Fact>

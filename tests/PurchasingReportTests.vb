@@ -1,5 +1,5 @@
 ' Jobs 23 and 24: purchase prices (SearchOrder) and purchase documents by vendor (Vendor1)
-' (data: data/09-purchasing.sql, Property.YearSetting 0; tests that set 1 put 0 back).
+' (data: data/09-purchasing.sql, Property.YearSetting 0; tests that set 1 put 0 back; a long list: data/16-paging.sql).
 Public Class PurchasingReportTests
     Private Shared Sub SetYearSetting(value As Integer)
         Dim info As New System.Diagnostics.ProcessStartInfo("mariadb")
@@ -43,6 +43,17 @@ Public Class PurchasingReportTests
         Finally
             SetYearSetting(0)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub SearchOrderNextPageGoesOnInTheSameOrder()
+        Dim page = OpenSearchOrderByName()
+        page.Post("txtSearch", "Paging towel", "txtSelectStart", "1/7/2026", "txtSelecetEnd", "31/8/2026", "btnOK", "OK")
+        Assert.Equal(50, Regex.Matches(page.Text, "Paging towel").Count)
+        Assert.Contains("Paging towel 00", page.Text)
+        page.Click("&gt;")
+        Dim items = Regex.Matches(page.Text, "Paging towel (\d\d)").Cast(Of Match).Select(Function(m) m.Groups(1).Value)
+        Assert.Equal({"50", "51", "52", "53", "54"}, items)
     End Sub
 
     <Fact>

@@ -1,4 +1,4 @@
-' Jobs 1 and 8: the sale's receipt and the vendor's details (data: data/03-receipt-vendor.sql).
+' Jobs 1 and 8: the sale's receipt and the vendor's details (data: data/03-receipt-vendor.sql, data/14-captions.sql).
 Public Class ReceiptAndVendorTests
     <Fact>
     Public Sub VendorPageShowsNameAddressProvinceAndPhones()
@@ -8,6 +8,15 @@ Public Class ReceiptAndVendorTests
         Assert.Contains("12 Sukhumvit Rd Soi 4 Khlong Toei 10110 Bangkok", page.Text)
         Assert.Contains("02-555-0101", page.Text)
         Assert.Contains("081-555-0101", page.Text)
+    End Sub
+
+    <Fact>
+    Public Sub VendorWithoutMobileShowsTheRest()
+        Dim page As New Browser
+        page.Open("DetailVendor.aspx?VendorID=1400")
+        Assert.DoesNotContain("alert(", page.Html)
+        Assert.Contains("Bare Linen", page.Text)
+        Assert.Contains("02-555-1400", page.Text)
     End Sub
 
     <Fact>

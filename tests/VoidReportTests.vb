@@ -34,7 +34,7 @@ Public Class VoidReportTests
         page.Post("ListBox1", "800", "ListBox1", "801", "txtSelectDateStart", "10/3/2026", "txtSelectDateEnd", "11/3/2026", "btnOK", "OK")
         Assert.Contains("Mali Chan RC032026/0801 2,000.00 100.00 1,900.00 RC032026/0803 500.00 0.00 500.00 " &
                         "RC032026/0804 1,200.00 120.00 1,080.00 Summary 3,700.00 220.00 3,480.00", page.Text)
-        Assert.Contains("Dao Ruang RC032026/0802 1,950.00 180.00 1,770.00 RC032026/0803 120.00 0.00 120.00 Summary", page.Text)
+        Assert.Contains("Dao Ruang RC032026/0802 1,950.00 180.00 1,770.00 RC032026/0803 120.00 0.00 120.00 Summary 2,070.00 180.00 1,890.00", page.Text)
     End Sub
 
     <Fact>
@@ -43,6 +43,10 @@ Public Class VoidReportTests
         page.Post("ListBox1", "801", "txtSelectDate1", "10/3/2026", "btnOK", "OK")
         Assert.Contains("Jasmine Spa Asok Dao Ruang RC032026/0802 1,950.00 180.00 1,770.00 Summary 1,950.00 180.00 1,770.00", page.Text)
         Assert.DoesNotContain("RC032026/0801", page.Text)
+        ' Alone too, a staff's bills include the paid bill whose item the staff voided.
+        page.PostBack("RadioButton5", "DateGroup", "RadioButton5")
+        page.Post("ListBox1", "801", "txtSelectDateStart", "10/3/2026", "txtSelectDateEnd", "11/3/2026", "btnOK", "OK")
+        Assert.Contains("Dao Ruang RC032026/0802 1,950.00 180.00 1,770.00 RC032026/0803 120.00 0.00 120.00 Summary 2,070.00 180.00 1,890.00", page.Text)
     End Sub
 
     <Fact>
@@ -82,9 +86,12 @@ Public Class VoidReportTests
     Public Sub VoidListsVoidedItemsByProduct()
         Dim page = VoidPage()
         page.Post("btnOK", "OK")
-        Assert.Contains("Void Group : Facial Dept : Facial Care Gold Facial 1 800.00 0.00 800.00 Subtotal 1 800.00 0.00 800.00 " &
-                        "Group : Massage Dept : Thai Massage Thai Massage 60 min 1 1,200.00 100.00 1,100.00 Foot Massage 30 min 1 500.00 0.00 500.00 " &
-                        "Subtotal 2 1,700.00 100.00 1,600.00 Other Menu 1 120.00 0.00 120.00", page.Text)
+        ' The page does not order the products of one department: either order of the two massages is right.
+        Assert.Matches("Void Group : Facial Dept : Facial Care Gold Facial 1 800.00 0.00 800.00 Subtotal 1 800.00 0.00 800.00 " &
+                       "Group : Massage Dept : Thai Massage (Thai Massage 60 min 1 1,200.00 100.00 1,100.00 |Foot Massage 30 min 1 500.00 0.00 500.00 ){2}" &
+                       "Subtotal 2 1,700.00 100.00 1,600.00 Other Menu 1 120.00 0.00 120.00", page.Text)
+        Assert.Contains("Foot Massage 30 min 1 500.00 0.00 500.00", page.Text)
+        Assert.Contains("Thai Massage 60 min 1 1,200.00 100.00 1,100.00", page.Text)
         Assert.Contains("Void Not Produce Group : Massage Dept : Oil Massage Aroma Oil 90 min 2 1,800.00 180.00 1,620.00 Subtotal 2 1,800.00 180.00 1,620.00 " &
                         "Dept : Thai Massage Thai Massage 60 min 1 1,200.00 120.00 1,080.00 Subtotal 1 1,200.00 120.00 1,080.00 Other Menu 1 150.00 0.00 150.00", page.Text)
     End Sub
