@@ -105,11 +105,11 @@ Public Class CardDetail2
             ' MemberID is quoted as a string literal with backslashes and quotes doubled.
             ' Provinces is not joined on any column, so DISTINCT is what folds the repeated rows
             ' back to one per history entry.
-            SQLSTR1 = "Select DISTINCT pf.CardNo,CONCAT(m.MemberFirstName,m.MemberLastName) as memberName, CurrentAmountMoney,amount,DATE_FORMAT(HistoryDateTime,'%d %b %Y')as HistoryDateTime,Transactionid,DATE_FORMAT(ExpireDate,'%d %b %Y')as ExpireDate,Computerid,  ph.Staffid,CONCAT(st.StaffFirstName, ' ', st.StaffLastName) as StaffName,  CONCAT(m.MemberFirstName,' ',m.MemberLastName) as mName From PrepaidCardInfo pf, Members m, PrepaidCardHistory ph, Staffs st, Provinces pr  Where(pf.Deleted = 0 And pf.PayTypeID = 9 And pf.MemberID <> 0) and m.MemberID = '" & Replace(Replace(MemberID, "\", "\\"), "'", "''") & "' and pf.CardID = " & ToSqlNumber(CardID) & " AND pf.MemberID = m.MemberID   and pf.CardID = ph.CardID  and pf.PayTypeID = ph.PayTypeID  and ph.Staffid = st.Staffid"
+            SQLSTR1 = "Select DISTINCT ph.HistoryDateTime as HistoryTime,pf.CardNo,CONCAT(m.MemberFirstName,m.MemberLastName) as memberName, CurrentAmountMoney,amount,DATE_FORMAT(HistoryDateTime,'%d %b %Y')as HistoryDateTime,Transactionid,DATE_FORMAT(ExpireDate,'%d %b %Y')as ExpireDate,Computerid,  ph.Staffid,CONCAT(st.StaffFirstName, ' ', st.StaffLastName) as StaffName,  CONCAT(m.MemberFirstName,' ',m.MemberLastName) as mName From PrepaidCardInfo pf, Members m, PrepaidCardHistory ph, Staffs st, Provinces pr  Where(pf.Deleted = 0 And pf.PayTypeID = 9 And pf.MemberID <> 0) and m.MemberID = '" & Replace(Replace(MemberID, "\", "\\"), "'", "''") & "' and pf.CardID = " & ToSqlNumber(CardID) & " AND pf.MemberID = m.MemberID   and pf.CardID = ph.CardID  and pf.PayTypeID = ph.PayTypeID  and ph.Staffid = st.Staffid ORDER BY ph.HistoryDateTime"
         Else
             ' ExpireDate comes back as '' rather than NULL here, so the expiry label shows blank
             ' instead of "No Expire".
-            SQLSTR1 = "Select DISTINCT ph.HistoryDateTime as HistoryTime,pf.CardNo,CurrentAmountMoney,amount,DATE_FORMAT(HistoryDateTime,'%d %b %Y')as HistoryDateTime,Transactionid, '' as ExpireDate,Computerid,  ph.Staffid, '' as StaffName,'Non Member' as mName  From PrepaidCardInfo pf, Members m, PrepaidCardHistory ph, Staffs st, Provinces pr Where(pf.Deleted = 0 And pf.PayTypeID = 9 And pf.MemberID <= 0) and pr.LangID = 2 and pf.CardID = " & ToSqlNumber(CardID) & " and pf.CardID = ph.CardID  and pf.PayTypeID = ph.PayTypeID  and ph.Staffid = st.Staffid"
+            SQLSTR1 = "Select DISTINCT ph.HistoryDateTime as HistoryTime,pf.CardNo,CurrentAmountMoney,amount,DATE_FORMAT(HistoryDateTime,'%d %b %Y')as HistoryDateTime,Transactionid, '' as ExpireDate,Computerid,  ph.Staffid, '' as StaffName,'Non Member' as mName  From PrepaidCardInfo pf, Members m, PrepaidCardHistory ph, Staffs st, Provinces pr Where(pf.Deleted = 0 And pf.PayTypeID = 9 And pf.MemberID <= 0) and pr.LangID = 2 and pf.CardID = " & ToSqlNumber(CardID) & " and pf.CardID = ph.CardID  and pf.PayTypeID = ph.PayTypeID  and ph.Staffid = st.Staffid ORDER BY ph.HistoryDateTime"
         End If
 
         Try
@@ -167,7 +167,7 @@ Public Class CardDetail2
                     ' out, so -120.5 shows as "(120.50)".
                     dtNew.Rows(i).Item("Amount1") = Format(Math.Abs(amount), "(##,##0.00)")
                 End If
-                ' Each amount is added with its stored sign, in the order the rows were returned.
+                ' Each amount is added with its stored sign, in the order of the history time.
                 ' For example, 500 followed by -120.50 gives totals of 500.00 and 379.50.
                 total += amount
                 dtNew.Rows(i).Item("Total") = Format(total, "##,##0.00")

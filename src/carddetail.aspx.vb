@@ -82,17 +82,17 @@ Public Class CardDetail
         If MemberID <> "xxx" Then
             ' DISTINCT collapses the repeats produced by tables listed here with no join
             ' condition, such as Provinces.
-            strSQL = "Select DISTINCT CONCAT(m.MemberFirstName,m.MemberLastName) as memberName, " & _
+            strSQL = "Select DISTINCT ph.HistoryDateTime as HistoryTime,CONCAT(m.MemberFirstName,m.MemberLastName) as memberName, " & _
                     "CurrentAmountMoney,amount,DATE_FORMAT(HistoryDateTime,'%d %b %Y')as HistoryDateTime,Transactionid,DATE_FORMAT(ExpireDate,'%d %b %Y')as ExpireDate,Computerid," & _
                     "  ph.Staffid,CONCAT(st.StaffFirstName, ' ', st.StaffLastName) as StaffName,  CONCAT(m.MemberFirstName,' ',m.MemberLastName) as mName " & _
                     "From SmartCardInfo pf, Members m, SmartCardHistory ph, Staffs st, Provinces pr  " & _
                     "Where(pf.Deleted = 0 And pf.MemberID <> 0) and m.MemberID = '" & safeMemberID & "' and pf.CardID = " & safeCardID & ""
-            strSQL += " AND pf.MemberID = m.MemberID   and pf.CardID = ph.CardID  and ph.Staffid = st.Staffid"
+            strSQL += " AND pf.MemberID = m.MemberID   and pf.CardID = ph.CardID  and ph.Staffid = st.Staffid ORDER BY ph.HistoryDateTime"
         Else
             strSQL = "Select DISTINCT ph.HistoryDateTime as HistoryTime,CurrentAmountMoney,amount,DATE_FORMAT(HistoryDateTime,'%d %b %Y')as HistoryDateTime,Transactionid, '' as ExpireDate,Computerid,  " & _
                 "ph.Staffid, '' as StaffName,'Non Member' as mName  From SmartCardInfo pf, Members m, SmartCardHistory ph, " & _
                 "Staffs st, Provinces pr Where(pf.Deleted = 0 And pf.MemberID <= 0) and pr.LangID = 2 and pf.CardID = " & safeCardID & ""
-            strSQL += " and pf.CardID = ph.CardID and ph.Staffid = st.Staffid"
+            strSQL += " and pf.CardID = ph.CardID and ph.Staffid = st.Staffid ORDER BY ph.HistoryDateTime"
         End If
         Try
             dt = ClassWeb.ListDataMember(strSQL, oConn)

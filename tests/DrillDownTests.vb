@@ -1,5 +1,6 @@
 ' Jobs 2-7, 9, 10: receipts, card-sale items, bill detail, card histories, pay and bank details
-' (data: data/04-drilldown.sql; rows equal in every shown column: data/13-equal-rows.sql).
+' (data: data/04-drilldown.sql; rows equal in every shown column: data/13-equal-rows.sql; history order:
+' data/20-card-history-order.sql).
 Public Class DrillDownTests
     Private Shared Function Show(url As String) As Browser
         Dim page As New Browser
@@ -152,6 +153,20 @@ Public Class DrillDownTests
         page = Show("CardDetail2.aspx?CardID=1300&MemberID=xxx")
         Assert.Contains("3 records found", page.Text)
         Assert.Contains("Top-up 01 Jun 2026 400.00 400.00 Top-up 01 Jun 2026 400.00 800.00 RC062026/1302 04 Jun 2026 (750.00) 50.00", page.Text)
+    End Sub
+
+    <Fact>
+    Public Sub CardHistoriesListEveryRowInDateOrder()
+        For Each kind In {"CardDetail", "CardDetail2"}
+            Dim page = Show(kind & ".aspx?CardID=2000&MemberID=2000")
+            Assert.Contains("5 records found", page.Text)
+            Assert.Contains("Top-up 28 Feb 2026 Dao Fah 1,000.00 1,000.00 Top-up 10 Mar 2026 Kaew Ta 200.00 1,200.00 " &
+                            "Top-up 10 Mar 2026 Kaew Ta 200.00 1,400.00 Top-up 12 Mar 2026 Kaew Ta -300.00 1,100.00 " &
+                            "Top-up 15 Mar 2026 Dao Fah 500.00 1,600.00", page.Text)
+            Assert.Matches("Total \d\d \w{3} \d{4} 1,600.00", page.Text)
+            page = Show(kind & ".aspx?CardID=2001&MemberID=xxx")
+            Assert.Contains("Top-up 28 Feb 2026 400.00 400.00 Top-up 05 Mar 2026 -100.00 300.00", page.Text)
+        Next
     End Sub
 
     <Fact>
