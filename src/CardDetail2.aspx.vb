@@ -91,6 +91,12 @@ Public Class CardDetail2
 
 
     End Sub
+
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
     Sub myBindData()
         Dim dt As DataTable, dtNew As DataTable
         Dim oClsWeb As New SYNClass.ClassWeb

@@ -107,6 +107,11 @@ Public Class Comment
 
     End Sub
 
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
     Private Sub btnInsert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnInsert.Click
         Dim oTrans As OdbcTransaction
         Dim drinsertstaffid As DataRow

@@ -170,6 +170,11 @@ Public Class CreditCard
         oConn.Close()
     End Sub
 
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
     ''' <summary>
     ''' Runs the given query and binds the rows to the given grid, then adds a grand total row at
     ''' the end.

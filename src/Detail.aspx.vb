@@ -77,6 +77,11 @@ Public Class Detail
 
     End Sub
 
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
     Sub mBindData()
         Dim sum_PDiscount, sum_Amount, sum_Price, sum_Nett As Double
         Dim dr As DataRow

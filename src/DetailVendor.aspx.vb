@@ -83,6 +83,12 @@ Public Class DetailVendor
         End Try
         oConn.Close()
     End Sub
+
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
     Public Sub DisplayAlert(ByVal message As String)
         ' A fresh Guid key keeps a second alert from being skipped as an already registered block.
         RegisterClientScriptBlock(Guid.NewGuid.ToString(), "<script language=""JavaScript"">" & GetAlertScript(message) & "</script>")

@@ -131,6 +131,11 @@ Public Class input
         End If
     End Sub
 
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
 #Region "GridSearch"
     Sub mSearchData()
         pStrSQL = "Select MemberCode,MemberFirstName,MemberLastName,Concat(MemberFirstName,' ',MemberLastName)as MemberName,MemberTelephone,Concat('<A HREF=\'Input.aspx\?MemberID=',MemberID,'\'>')as Link From Members"

@@ -101,6 +101,11 @@ Public Class MoneyCoupon
         End If
     End Sub
 
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         ' A new search starts on page one, because the new result may have fewer pages than the
         ' current index.

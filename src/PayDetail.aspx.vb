@@ -59,6 +59,12 @@ Public Class PayDetail
         DataGrid1.Columns(2).HeaderText = textTable.Rows(16)("TextParamValue") 'total
         mBindData()
     End Sub
+
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
     Public Sub mBindData()
         'Declare---------------------------------------------------------------------------------------------------------
         Dim dt2 As New DataTable

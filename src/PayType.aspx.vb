@@ -103,6 +103,11 @@ Public Class PayType
 
     End Sub
 
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         ' Restarts at page 0 because the new query may return fewer pages than the page now shown.
         DataGrid1.CurrentPageIndex = 0

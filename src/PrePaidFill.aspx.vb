@@ -175,6 +175,11 @@ Public Class PrePaidFill
         End If
     End Sub
 
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         ' A new search goes back to page 0 so the old page index cannot point past the new result.
         DataGrid1.CurrentPageIndex = 0

@@ -97,6 +97,11 @@ Public Class SearchCriteria
         End If
     End Sub
 
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
 #Region "Select Report"
     Public Sub mySelectReport()
         Me.ViewState("myStrSQL") = ""

@@ -106,6 +106,11 @@ Public Class SearchOrder
         End If
     End Sub
 
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
     ''' <summary>
     ''' Group mode clears the search text so that mode's filter starts empty.
     ''' </summary>

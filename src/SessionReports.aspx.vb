@@ -111,6 +111,12 @@ Public Class SessionReports
             mBindDropDownList1()
         End If
     End Sub
+
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         ' SelectedValue is always a numeric ProductLevelID or "999", which CDbl can convert.
         If CDbl(DropDownList1.SelectedValue.ToString) = 999 Or txtSelectDate.Text = "" Then

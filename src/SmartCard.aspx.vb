@@ -124,6 +124,11 @@ Public Class SmartCard
         btnShow.Text = textTable.Rows(17).Item("TextParamValue")
     End Sub
 
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
 #Region "Select Radio"
     Private Sub btnSelect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelect.Click
         DataGrid1.CurrentPageIndex = 0

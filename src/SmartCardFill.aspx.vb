@@ -92,6 +92,12 @@ Public Class SmartCardFill
             mBindListBox1()
         End If
     End Sub
+
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
     Public Sub mBindData()
         Dim dblTotalAmount As Double
         Dim dblAmount As Double

@@ -49,6 +49,11 @@ Public Class Transaction
         myBindData()
     End Sub
 
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
     Sub myBindData()
         Dim dtgetData As DataTable
         Dim tmpDV As DataTable

@@ -48,6 +48,11 @@ Public Class Transaction2
         myBindData()
     End Sub
 
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
     Sub myBindData()
         Dim strSQL, strSQL2, strConcat As String
         Dim i As Integer

@@ -106,6 +106,11 @@ Public Class Vendor1
         oConn.Close()
     End Sub
 
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
     Public Sub mBindDataGroup()
         pStrSQL = "Select VendorGroupName From VendorGroup Where Deleted = 0"
         Try

@@ -206,6 +206,11 @@ Public Class VoidBill
 
     End Sub
 
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
 #Region "Check Data"
     Function ChkmyData() As Integer
         If RadioButton1.Checked = True Then

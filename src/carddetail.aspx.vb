@@ -62,6 +62,11 @@ Public Class CardDetail
         myBindData()
     End Sub
 
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
     Sub myBindData()
         Dim dt_new, dt As DataTable
         Dim c As New ClassWeb

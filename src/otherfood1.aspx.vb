@@ -91,6 +91,12 @@ Public Class OtherFood1
             mBindListBox1()
         End If
     End Sub
+
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
     Sub SelectRadioButton1(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Panel2.Visible = False
         Panel1.Visible = True

@@ -119,6 +119,11 @@ Public Class BankDetail
         oConn.Close()
     End Sub
 
+    ' Closes the connection that Page_Load opened, whichever way the request went.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        oConn.Close()
+    End Sub
+
     ''' <summary>
     ''' Backslashes are doubled as well as quotes because MySQL treats backslash as an escape inside
     ''' string literals. Nothing stays Nothing, which concatenates as empty text.
