@@ -118,13 +118,13 @@ Public Class Comment
         Dim dtliststaff As New DataTable
         Dim Getson As Integer
 
-        oTrans = oConn.BeginTransaction(IsolationLevel.Serializable)
         If Trim(txtComment.Text) = "" Then
             DisplayAlert(textTable.Rows(18).Item("TextParamValue"))
             Exit Sub
         Else
             pStrSQL = "Insert INTO MemberComment (AppointmentID,Comment,CommentDate,InputBy) VALUES ('" & EscapeSql(ViewState("AppointmentID")) & "','" & EscapeSql(Trim(txtComment.Text)) & "',NOW(),'" & Session("StaffID") & "')"
         End If
+        oTrans = oConn.BeginTransaction(IsolationLevel.Serializable)
 
         Try
 
@@ -152,7 +152,8 @@ Public Class Comment
 
         Catch ex As Exception
             DisplayAlert(ex.Message.ToString)
-            oTrans.Rollback()
+            ' A committed transaction has no connection left and nothing to roll back.
+            If oTrans.Connection IsNot Nothing Then oTrans.Rollback()
         Finally
             oConn.Close()
         End Try

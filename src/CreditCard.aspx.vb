@@ -226,12 +226,13 @@ Public Class CreditCard
 
     ''' <summary>
     ''' Paging applies only to the detail grid. The query is not stored between requests, so it is
-    ''' rebuilt from the current control values.
+    ''' rebuilt from the current control values; values that ChkData refuses stop at its alert.
     ''' </summary>
     Public Sub pageDataGrid(ByVal source As Object, ByVal e As DataGridPageChangedEventArgs)
         Dim mSQL As String
         DataGrid1.CurrentPageIndex = e.NewPageIndex
         mSQL = ChkData()
+        If mSQL = "xxx" Then Exit Sub
         myBindData(mSQL, DataGrid1)
     End Sub
     ''' <summary>

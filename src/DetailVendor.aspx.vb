@@ -49,14 +49,14 @@ Public Class DetailVendor
         ' If VendorID is missing or not a whole number, TryParse leaves vendorID at 0, so the
         ' query looks up VendorID 0.
         Double.TryParse(Request.QueryString("VendorID"), System.Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture, vendorID)
-        ' Filtering on pv.LangID in the Where clause also drops vendors that have no matching
-        ' province row.
+        ' The province's language is part of the join, so a vendor with no province row in this
+        ' language is still found, with no province name.
         mStrSQL = "Select DISTINCT vd.VendorName," & _
                   "Concat(vd.VendorFirstName,' ',vd.VendorLastName)as VendorFirstName," & _
                   "vd.VendorAddress1,vd.VendorAddress2," & _
                   "vd.VendorCity,vd.VendorZipCode,pv.ProvinceName,vd.VendorTelephone, vd.VendorMobile " & _
                   "From  Vendors vd Left Join Provinces pv On vd.VendorProvince = pv.ProvinceID " & _
-                  "Where pv.LangID = " & Session("LangID") & " And vd.VendorID = " & vendorID.ToString(System.Globalization.CultureInfo.InvariantCulture) & ";"
+                  "And pv.LangID = " & Session("LangID") & " Where vd.VendorID = " & vendorID.ToString(System.Globalization.CultureInfo.InvariantCulture) & ";"
 
         Try
             dt = ClassWeb.ListDataMember(mStrSQL, oConn)

@@ -124,7 +124,10 @@ Public Class PayType
         ' RadioButton4 is the choice that queries pay types 2, 3 and 9 together.
         RadioButton4.Checked = True
 
+        ' Back to single-date mode: its choice, with the range choice cleared, and its date box.
         RadioButton5.Checked = True
+        RadioButton6.Checked = False
+        mSelectRadioButton5(sender, e)
         txtSelectDate1.Text = ""
         txtSelectDateStart.Text = ""
         txtSelectDateEnd.Text = ""

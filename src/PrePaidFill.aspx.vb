@@ -98,8 +98,8 @@ Public Class PrePaidFill
     End Sub
 
     ''' <summary>
-    ''' Returns "" for no date filter, "xxx" for invalid input, and otherwise a SQL fragment
-    ''' starting with " And ". IsDate and CDate parse with the current culture.
+    ''' Returns "" for no date filter, "xxx" for invalid input or an end date alone, and otherwise a
+    ''' SQL fragment starting with " And ". IsDate and CDate parse with the current culture.
     ''' </summary>
     Function ChkDate() As String
         If IsDate(txtSelectDateStart.Text) And IsDate(txtSelectDateEnd.Text) Then
@@ -138,6 +138,9 @@ Public Class PrePaidFill
                     End If
                 End If
             End If
+        Else
+            ' An end date with no start date is refused.
+            Return "xxx"
         End If
     End Function
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

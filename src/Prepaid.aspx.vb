@@ -109,7 +109,7 @@ Public Class Prepaid
     End Sub
 
     Private Sub btnShow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnShow.Click
-
+        DataGrid1.CurrentPageIndex = 0
         If RadioButton1.Checked = True Then
             DisableTextBox()
             Panel1.Visible = True
@@ -232,6 +232,10 @@ Public Class Prepaid
             mTemp1 = " And m.MemberCode Like '" & SqlText(txtByMemberCode.Text) & "%'"
             mStrSQL += mTemp1
         End If
+        If txtByCardNo.Text <> "" Then
+            mTemp1 = " And pf.CardNo Like '" & SqlText(txtByCardNo.Text) & "%'"
+            mStrSQL += mTemp1
+        End If
 
 
         Return mStrSQL
@@ -315,6 +319,7 @@ Public Class Prepaid
     Private Sub btnSubmit1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSubmit1.Click
         ' Search results are bound only in search mode. In show-all mode this button does nothing.
         If RadioButton2.Checked = True Then
+            DataGrid1.CurrentPageIndex = 0
             mString = ChkData()
             myBindData(mString)
         End If

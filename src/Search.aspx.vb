@@ -70,7 +70,8 @@ Public Class Search
         End If
 
         If strLastName = "" And strFirstName = "" And strTelephone = "" Then
-            strSearch = ""
+            ' No name, last name or phone: every appointment, within the insert dates when given.
+            strSearch = " 1=1"
         End If
         If strLastName <> "" And strFirstName = "" And strTelephone = "" Then
             strSearch = "((FirstName Like '" + strNameValue + "%') OR (FirstName Like '%" + strNameValue + "') OR (FirstName Like '%" + strNameValue + "%'))"

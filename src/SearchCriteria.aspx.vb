@@ -374,7 +374,7 @@ Public Class SearchCriteria
     Public Function ChkData() As String
         Dim tempString As String
         Dim mySQL As String = "Select ProductName,SUM(od.Amount)as Amount,SUM(odd.salePrice)as salePrice,SUM(ot.OtherAmountDiscount)as OtherAmountDiscount From OrderDetail od,OrderTransaction ot,Products pd,OrderDiscountDetail odd, ProductDept pt,ProductGroup pg " & _
-                              "Where (!(ot.Deleted = 1 && od.Deleted = 1 && pt.Deleted = 1 && pg.Deleted = 1 && pd.Deleted = 1) " & _
+                              "Where (!(ot.Deleted = 1 || od.Deleted = 1 || pt.Deleted = 1 || pg.Deleted = 1 || pd.Deleted = 1) " & _
                                 "&& ot.ShopID = " & SqlNumber(DropDownList1.SelectedValue.ToString) & _
                                 " && od.OrderStatusID = 1 && ot.TransactionStatusID = 2)" & _
                                 " && pg.ProductLevelID = ot.ShopID" & _

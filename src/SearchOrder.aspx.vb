@@ -174,6 +174,15 @@ Public Class SearchOrder
 
     Public Sub mBindDropDownList2()
         Dim lst As New ListItem
+        ' With the "all" group chosen there is no group to list departments of: the list keeps only
+        ' its "all" entry, so no department of an earlier group stays behind as a filter.
+        If DropDownList1.SelectedValue = "999" Then
+            DropDownList2.Items.Clear()
+            lst.Text = textTable.Rows(5).Item("TextParamValue")
+            lst.Value = "999"
+            DropDownList2.Items.Add(lst)
+            Exit Sub
+        End If
         Try
             ' The group ID goes through SqlNumber, so a non-integer value throws before any SQL is
             ' sent.

@@ -201,6 +201,12 @@ Public Class SmartCard
             mString = mString & mStr
         End If
 
+        'Search by Card No-----------------
+        If Me.txtByCardNo.Text <> "" Then
+            mStr = " And pf.CardID Like '" & SqlText(txtByCardNo.Text) & "%'"
+            mString = mString & mStr
+        End If
+
 
         ChkData = mString & " Group By pf.CardID; "
     End Function

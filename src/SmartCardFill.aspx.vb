@@ -267,6 +267,9 @@ Public Class SmartCardFill
                     Return " And smartcardhistory.HistoryDateTime >= " & FormatDate(CDate(txtSelectDateStart.Text)) & " And smartcardhistory.HistoryDateTime <= " & FormatDate(CDate(txtSelectDateEnd.Text).AddDays(1))
                 End If
             End If
+        Else
+            ' An end date with no start date is missing its start, so it is refused.
+            Return "xxx"
         End If
     End Function
 

@@ -275,7 +275,7 @@ Public Class Void
         & " ON od.OrderDetailID = odd.OrderDetailID" _
         & " And od.ComputerID = odd.ComputerID" _
         & " And od.TransactionID = odd.TransactionID" _
-        & " WHERE not(((od.Deleted=1 And pd.Deleted=1 And pg.Deleted=1)))" _
+        & " WHERE not(((od.Deleted=1 Or pd.Deleted=1 Or pg.Deleted=1)))" _
         & "And(((od.OrderStatusID) In (3,4)))" _
         & " And (Not(pt.ProductID = 0)) " & ChkDataRadioButton3() _
         & " And pd.ProductGroupID = pg.ProductGroupID" _
@@ -515,7 +515,7 @@ Public Class Void
         & " ON od.OrderDetailID = odd.OrderDetailID" _
         & " And od.ComputerID = odd.ComputerID" _
         & " And od.TransactionID = odd.TransactionID" _
-        & " WHERE not(((od.Deleted=1 And pd.Deleted=1 And pg.Deleted=1)))" _
+        & " WHERE not(((od.Deleted=1 Or pd.Deleted=1 Or pg.Deleted=1)))" _
         & "And(((od.OrderStatusID) In (3,4)))" _
         & " And (Not(pt.ProductID = 0)) " & ChkDataRadioButton4() _
         & " And pd.ProductGroupID = pg.ProductGroupID" _
@@ -737,7 +737,7 @@ Public Class Void
         & " ON od.OrderDetailID = odd.OrderDetailID" _
         & " And od.ComputerID = odd.ComputerID" _
         & " And od.TransactionID = odd.TransactionID" _
-        & " WHERE not(((od.Deleted=1 And pd.Deleted=1 And pg.Deleted=1)))" _
+        & " WHERE not(((od.Deleted=1 Or pd.Deleted=1 Or pg.Deleted=1)))" _
         & "And(((od.OrderStatusID) In (3,4)))" _
         & " And (Not(pt.ProductID = 0))" & ChkDataRadioButton5() _
         & " And pd.ProductGroupID = pg.ProductGroupID" _

@@ -532,7 +532,8 @@ Public Class VoidBill
                         If dtOrder.Rows.Count = 0 Then
                             DataGrid2.DataSource = dt2
                             DataGrid2.DataBind()
-                            Exit Sub
+                            ' This staff has no voided bills here; the next staff is still reported.
+                            Continue For
                         Else
                             dr = dt2.NewRow
                             dr("ReceiptNo") = DropDownList1.SelectedItem.Text.ToString

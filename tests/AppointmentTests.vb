@@ -107,6 +107,10 @@ Public Class AppointmentTests
         Assert.Contains("<A HREF='Search.aspx?AppointmentID=1000'>Kanda Sipsuk-Ten</a>", page.Html)
         Assert.Contains("<A HREF='Search.aspx?AppointmentID=1001'>Kanda Sipsuk-Ten</a>", page.Html)
         Assert.Contains("Kanda Sipsuk-Ten 081-610-0303", page.Text)
+        ' Insert dates alone are a search too.
+        page = SearchByLast("", "txtSelectDateStart", "1/1/2026", "txtSelectDateEnd", "31/1/2026")
+        Assert.DoesNotContain("alert(", page.Html)
+        Assert.Contains("value=""081-610-0101""", page.Html)
     End Sub
 
     <Fact>

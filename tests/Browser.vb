@@ -40,11 +40,12 @@ Public Class Browser
         Return Html
     End Function
 
-    ' Follows a postback link (a grid's pager or sort link) by the text it shows, e.g. "&gt;" for the next page.
-    Public Function Click(linkText As String) As String
+    ' Follows a postback link (a grid's pager or sort link) by the text it shows, e.g. "&gt;" for the next page,
+    ' with the form's fields changed as in Post.
+    Public Function Click(linkText As String, ParamArray fields() As String) As String
         Dim link = Regex.Match(Html, "__doPostBack\(&#39;([^&]+)&#39;,&#39;&#39;\)""[^>]*>" & Regex.Escape(linkText) & "<")
         Assert.True(link.Success, "no link " & linkText)
-        Return PostBack(link.Groups(1).Value)
+        Return PostBack(link.Groups(1).Value, fields)
     End Function
 
     Private Function FormFields() As List(Of KeyValuePair(Of String, String))

@@ -1,5 +1,5 @@
 ' Jobs 17-20: the smart-card and prepaid-card lists and their top-up reports (data: data/07-cards.sql; more
-' cards in data/13-equal-rows.sql and data/15-smartcards.sql).
+' cards in data/13-equal-rows.sql, data/15-smartcards.sql and data/24-finds.sql).
 Public Class CardReportTests
     Private Shared Function Fill(page As String, ParamArray fields() As String) As Browser
         Dim b As New Browser
@@ -68,6 +68,9 @@ Public Class CardReportTests
         Assert.DoesNotContain("Ratree", page.Text)
         page.Post("txtByName", "Nobody", "btnShow", "Find")
         Assert.Contains("alert('Data No Found!')", page.Html)
+        page.Post("txtByName", "", "txtByCardNo", "701", "btnShow", "Find")
+        Assert.Contains("701 Wichai Boonmee", page.Text)
+        Assert.DoesNotContain("Ratree", page.Text)
     End Sub
 
     <Fact>
@@ -94,6 +97,22 @@ Public Class CardReportTests
         page.Post("txtByMemberCode", "M-70", "btnSubmit1", "Find")
         Assert.Contains("M-700 850.00 31 Jan 2027 02-700-0002 P-702 Wichai Boonmee 081-700-0002 M-701 1,200.00 28 Feb 2027 Total 2,050.00", page.Text)
         Assert.DoesNotContain("NoMember", page.Text)
+        page.Post("txtByMemberCode", "", "txtByCardNo", "P-2450", "btnSubmit1", "Find")
+        Assert.Contains("P-2450 Zin Kaew", page.Text)
+        Assert.DoesNotContain("P-700", page.Text)
+    End Sub
+
+    <Fact>
+    Public Sub PrepaidNewListStartsOnItsFirstPage()
+        Dim page As New Browser
+        page.Open("Prepaid.aspx")
+        page.Post("btnShow", "Search")
+        page.Click("&gt;")
+        Assert.Contains("P-2451 Zin Pong", page.Text)
+        page.Post("ShowMode", "RadioButton2", "btnShow", "Search")
+        page.Post("txtByMemberCode", "M-70", "btnSubmit1", "Find")
+        Assert.DoesNotContain("alert(", page.Html)
+        Assert.Contains("Total 2,050.00", page.Text)
     End Sub
 
     <Fact>
@@ -114,6 +133,7 @@ Public Class CardReportTests
         Assert.Contains("alert('Please select a shop')", Fill("SmartCardFill.aspx", "txtSelectDateStart", "1/3/2026").Html)
         Dim page = Fill("SmartCardFill.aspx", "ListBox1", "701", "txtSelectDateStart", "31/3/2026", "txtSelectDateEnd", "1/3/2026")
         Assert.Contains("alert('Invalid date')", page.Html)
+        Assert.Contains("alert('Invalid date')", Fill("SmartCardFill.aspx", "ListBox1", "700", "txtSelectDateStart", "", "txtSelectDateEnd", "31/3/2026").Html)
     End Sub
 
     <Fact>
@@ -132,6 +152,8 @@ Public Class CardReportTests
     <Fact>
     Public Sub PrePaidFillRefusesABadDate()
         Dim page = Fill("PrePaidFill.aspx", "ListBox1", "700", "txtSelectDateStart", "abc", "txtSelectDateEnd", "abc")
+        Assert.Contains("alert('Invalid Date!')", page.Html)
+        page = Fill("PrePaidFill.aspx", "ListBox1", "700", "txtSelectDateStart", "", "txtSelectDateEnd", "31/3/2026")
         Assert.Contains("alert('Invalid Date!')", page.Html)
     End Sub
 End Class

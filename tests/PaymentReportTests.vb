@@ -1,5 +1,5 @@
 ' Jobs 11-13: payments by pay type, card payments (detail and per-bank summary), money coupons
-' (data: data/05-payments.sql, shops 500 and 501, April 2026).
+' (data: data/05-payments.sql, shops 500 and 501, April 2026; data/24-finds.sql, shop 2400).
 Public Class PaymentReportTests
     Private Shared Function PayType(ParamArray fields() As String) As Browser
         Dim page As New Browser
@@ -33,6 +33,11 @@ Public Class PaymentReportTests
         page.Post("ListBox1", "500", "ListBox1", "501", "PayTypeGroup", "RadioButton3",
                   "txtSelectDateStart", "1/4/2026", "txtSelectDateEnd", "5/4/2026", "btnOK", "OK")
         Assert.Contains("Lotus Spa Silom Prepaid Card 250.00 Total 250.00", page.Text)
+        ' Cancel goes back to the one-date choice and its box.
+        page.Post("btnCancel", "Cancel")
+        Assert.Contains("name=""txtSelectDate1""", page.Html)
+        Assert.DoesNotContain("name=""txtSelectDateStart""", page.Html)
+        Assert.DoesNotContain("checked", Regex.Match(page.Html, "<input[^>]*""RadioButton6""[^>]*>").Value)
     End Sub
 
     <Fact>
@@ -74,6 +79,12 @@ Public Class PaymentReportTests
         page.Post("DropDownList4", "500", "btnGo", "Show")
         Assert.Contains("alert('Please select a bank, card type or date')", page.Html)
         page.Post("DropDownList4", "500", "txtSelectStart", "1/13/2026", "btnGo", "Show")
+        Assert.Contains("alert('Invalid date')", page.Html)
+        ' A page change of the detail grid stops at the same alert (data/24-finds.sql: 51 payments of shop 2400).
+        page.Post("DropDownList4", "2400", "txtSelectStart", "1/8/2026", "txtSelectEnd", "1/8/2026", "btnGo", "Show")
+        Assert.Contains("3600-0000-2400", page.Text)
+        page.Click("&gt;", "txtSelectStart", "1/13/2026")
+        Assert.Equal(1, Regex.Matches(page.Html, "alert\(").Count)
         Assert.Contains("alert('Invalid date')", page.Html)
     End Sub
 

@@ -30,6 +30,11 @@ Public Class PurchasingReportTests
         Assert.Contains("Herb House Somchai Jaidee 02-555-0902 Almond oil 09 Mar 2026 250.50 GR032026/0023", page.Text)
         Assert.Contains("href=""DetailVendor.aspx?VendorID=900""", page.Html)
         Assert.DoesNotContain("Lemongrass", page.Text)
+        ' Choosing every group again leaves no department of the earlier group behind.
+        Assert.Contains(">Oils</option>", page.Html)
+        page.PostBack("DropDownList1", "DropDownList1", "999")
+        Assert.DoesNotContain("alert(", page.Html)
+        Assert.DoesNotContain(">Oils</option>", page.Html)
     End Sub
 
     <Fact>

@@ -57,6 +57,10 @@ Public Class SalesReportTests
         page = SearchCriteriaOf("601")
         page.Post("txtSelectDate", "14/04/2026", "btnOK", "OK")
         Assert.Contains("Foot Massage 45 1.00 450.00 100.00", page.Text)
+        ' A deleted line of the bill is left out (data/24-finds.sql).
+        page = SearchCriteriaOf("2400")
+        page.Post("txtSelectDate", "20/08/2026", "btnOK", "OK")
+        Assert.Contains("Herbal Compress 1.00 500.00 100.00", page.Text)
     End Sub
 
     <Fact>

@@ -1,4 +1,5 @@
-' Jobs 21 and 22: voided bills (VoidBill) and voided items (Void) (data: data/08-voids.sql, shop 800).
+' Jobs 21 and 22: voided bills (VoidBill) and voided items (Void) (data: data/08-voids.sql, shop 800;
+' data/24-finds.sql, shop 2400).
 Public Class VoidReportTests
     Private Shared Function VoidBill(mode As String) As Browser
         Dim page As New Browser
@@ -61,6 +62,16 @@ Public Class VoidReportTests
     End Sub
 
     <Fact>
+    Public Sub VoidBillByStaffGoesOnPastAStaffWithNoBillsToShow()
+        ' data/24-finds.sql: staff 2460 voided a bill whose items name no voiding staff; staff 2461 voided one.
+        Dim page As New Browser
+        page.Open("VoidBill.aspx")
+        page.PostBack("RadioButton2", "DropDownList1", "2400", "ModeGroup", "RadioButton2")
+        page.Post("txtSelectDate1", "10/8/2026", "btnOK", "OK")
+        Assert.Contains("Porn Dee RC082026/2461 300.00 0.00 300.00 Summary 300.00 0.00 300.00", page.Text)
+    End Sub
+
+    <Fact>
     Public Sub VoidBillByReceiptNumberFindsTheBill()
         Dim page = VoidBill("RadioButton3")
         Assert.Contains("value=""RC""", page.Html)
@@ -113,6 +124,19 @@ Public Class VoidReportTests
         page.Post("txtSelectDateStart", "10/3/2026", "txtSelectDateEnd", "10/3/2026", "ListByGroup", "RadioButton5", "btnOK", "OK")
         Assert.Contains("Void Group : Facial 1 800.00 0.00 800.00 Group : Massage 1 1,200.00 100.00 1,100.00 Subtotal 2 2,000.00 100.00 1,900.00 " &
                         "Void Not Produce Group : Massage 2 1,800.00 180.00 1,620.00 Other Menu 1 150.00 0.00 150.00 Subtotal 3 1,950.00 180.00 1,770.00", page.Text)
+    End Sub
+
+    <Fact>
+    Public Sub VoidLeavesOutDeletedLinesInEveryView()
+        ' data/24-finds.sql: on 20 August one voided Herbal Steam, and one more that is deleted.
+        For Each view In {"RadioButton3", "RadioButton4", "RadioButton5"}
+            Dim page As New Browser
+            page.Open("Void.aspx")
+            page.PostBack("DropDownList1", "DropDownList1", "2400")
+            page.Post("txtSelectDate1", "20/8/2026", "ListByGroup", view, "btnOK", "OK")
+            Assert.Contains("1 300.00 0.00 300.00", page.Text)
+            Assert.DoesNotContain("600.00", page.Text)
+        Next
     End Sub
 
     <Fact>
