@@ -222,7 +222,7 @@ Public Class CardDetail2
         Me.RegisterClientScriptBlock(System.Guid.NewGuid().ToString(), "<script language=""JavaScript"">" + GetAlertScript(message) + "</script>")
     End Sub
     Public Function GetAlertScript(ByVal message As String) As String
-        Return "alert('" + message.Replace("'", "\'") + "');"
+        Return "alert('" + message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") + "');"
     End Function
 
     Public Sub DisplayPopup(ByVal url As String, ByVal options As String)

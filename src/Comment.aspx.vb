@@ -47,7 +47,7 @@ Public Class Comment
         RegisterClientScriptBlock(System.Guid.NewGuid().ToString(), "<script language=""JavaScript"">" & GetAlertScript(message) & "</script>")
     End Sub
     Public Function GetAlertScript(ByVal message As String) As String
-        Return "alert('" + message.Replace("'", "\'") + "');"
+        Return "alert('" + message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") + "');"
     End Function
 #End Region
 

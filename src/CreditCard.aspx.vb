@@ -249,7 +249,7 @@ Public Class CreditCard
     ''' example, Can't becomes alert('Can\'t');.
     ''' </summary>
     Public Function GetAlertScript(ByVal message As String) As String
-        Return "alert('" & message.Replace("'", "\'") & "');"
+        Return "alert('" & message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") & "');"
     End Function
     ''' <summary>
     ''' Startup scripts are written after the form elements, so the popup opens once the page has

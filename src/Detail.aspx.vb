@@ -47,9 +47,9 @@ Public Class Detail
         End Sub
 
         Public Function GetAlertScript(ByVal message As String) As String
-            ' Only single quotes are escaped, since the message sits inside a single-quoted
-            ' JavaScript string.
-            Return "alert('" + message.Replace("'", "\'") + "');"
+            ' Backslashes, single quotes and line breaks are escaped, since the message sits inside a
+            ' single-quoted JavaScript string.
+            Return "alert('" + message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") + "');"
         End Function
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

@@ -97,6 +97,6 @@ Public Class DetailVendor
     Public Function GetAlertScript(ByVal message As String) As String
         ' Single quotes are escaped because the message sits inside a single-quoted JavaScript
         ' string.
-        Return "alert('" & message.Replace("'", "\'") & "');"
+        Return "alert('" & message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") & "');"
     End Function
 End Class

@@ -55,7 +55,7 @@ Public Class MoneyCoupon
     Function GetAlertScript(ByVal message As String) As String
         ' Single quotes are escaped so the message cannot close the JavaScript string literal
         ' early.
-        Return "alert('" & message.Replace("'", "\'") & "');"
+        Return "alert('" & message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") & "');"
     End Function
 
     Private Function EscapeSql(ByVal value As String) As String

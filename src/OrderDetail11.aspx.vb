@@ -150,7 +150,7 @@ Public Class OrderDetail11
     Public Function GetAlertScript(ByVal message As String) As String
         ' Single quotes are escaped so the message stays inside the single-quoted JavaScript
         ' literal.
-        Return "alert('" + message.Replace("'", "\'") + "');"
+        Return "alert('" + message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") + "');"
     End Function
 
     ''' <summary>

@@ -42,7 +42,7 @@ Public Class PayType
     Public Function GetAlertScript(ByVal message As String) As String
         ' Single quotes are escaped so the message cannot close the JavaScript string literal it
         ' is placed in.
-        Return "alert('" & message.Replace("'", "\'") & "');"
+        Return "alert('" & message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") & "');"
     End Function
 
     ''' <summary>

@@ -50,7 +50,7 @@ Public Class PrePaidFill
     Function GetAlertScript(ByVal message As String) As String
         ' Single quotes are escaped because the message is placed inside a single-quoted
         ' JavaScript string.
-        Return "alert('" & message.Replace("'", "\'") & "');"
+        Return "alert('" & message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") & "');"
     End Function
 
     Sub mBindListBox1()

@@ -302,8 +302,9 @@ Public Class Prepaid
           "<script language=""JavaScript"">" + GetAlertScript(message) + "</script>")
     End Sub
     Public Function GetAlertScript(ByVal message As String) As String
-        ' Only single quotes are escaped, so the message fits inside the quoted JavaScript string.
-        Return "alert('" + message.Replace("'", "\'") + "');"
+        ' Backslashes, single quotes and line breaks are escaped, so the message fits inside the quoted
+        ' JavaScript string.
+        Return "alert('" + message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") + "');"
     End Function
 
     Public Sub DisplayPopup(ByVal url As String, ByVal options As String)

@@ -29,7 +29,7 @@ Public Class Search
     End Sub
 
     Function GetAlertScript(ByVal message As String) As String
-        Return ("alert('" & message.Replace("'", "\'") & "');")
+        Return ("alert('" & message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") & "');")
     End Function
 
     Private Sub EncodeLinkNames(ByVal table As DataTable)

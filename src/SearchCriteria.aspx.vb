@@ -43,7 +43,7 @@ Public Class SearchCriteria
     End Sub
 
     Public Function GetAlertScript(ByVal message As String) As String
-        Return "alert('" & message.Replace("'", "\'") & "');"
+        Return "alert('" & message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") & "');"
     End Function
 
 #End Region

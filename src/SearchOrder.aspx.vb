@@ -57,7 +57,7 @@ Public Class SearchOrder
 
     Public Function GetAlertScript(ByVal message As String) As String
         ' Escapes single quotes so exception text cannot end the JavaScript string early.
-        Return "alert('" + message.Replace("'", "\'") + "');"
+        Return "alert('" + message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") + "');"
     End Function
 
 #End Region

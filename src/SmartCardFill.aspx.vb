@@ -53,7 +53,7 @@ Public Class SmartCardFill
         'Used to prevent javascript functions from throwing errors
         '</summary>
         '<param name=message></param>
-        GetAlertScript = "alert('" & message.Replace("'", "\'") & "');"
+        GetAlertScript = "alert('" & message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") & "');"
     End Function
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

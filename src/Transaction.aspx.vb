@@ -33,7 +33,7 @@ Public Class Transaction
     End Sub
 
     Function GetAlertScript(ByVal message As String) As String
-        Return "alert('" & message.Replace("'", "\'") & "');"
+        Return "alert('" & message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") & "');"
     End Function
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         oConn = oMyConn.EstablishConnection
@@ -117,7 +117,7 @@ Public Class Transaction
 
             Next
 
-            If MD = 0 Or SD = 0 Or VD = 0 Or FD = 0 Or PD = 0 Or LD = 0 Or AD = 0 Then
+            If MD <> 0 Or SD <> 0 Or VD <> 0 Or FD <> 0 Or PD <> 0 Or LD <> 0 Or AD <> 0 Then
 
                 If MD <> 0 Then
                     dr = dtgetData.NewRow

@@ -96,7 +96,7 @@ Public Class Transaction2
             Next
             ' Payment rows all carry the same sale's discount, so the first one is read; with no
             ' payment rows this throws and the catch shows the message as an alert.
-            If CInt(dt2.Rows(0).Item("OtherAmountDiscount")) <> 0 Then
+            If CDbl(dt2.Rows(0).Item("OtherAmountDiscount")) <> 0 Then
                 drNew = dt.NewRow
                 drNew("ProductName") = "<font color='#3300FF'>" & textTable.Rows(20).Item("TextParamValue") & "</font>"
                 drNew("SalePrice") = "<font color='#3300FF'>" & dt2.Rows(0).Item("OtherAmountDiscount") & "</font>"
@@ -129,7 +129,7 @@ Public Class Transaction2
 
     Function GetAlertScript(ByVal message As String) As String
         ' Quotes are escaped so the message stays inside the script's string literal.
-        Return "alert('" + message.Replace("'", "\'") + "');"
+        Return "alert('" + message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") + "');"
     End Function
 
     Sub pageDataBind(ByVal source As Object, ByVal e As DataGridPageChangedEventArgs)

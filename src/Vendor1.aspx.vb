@@ -192,7 +192,7 @@ Public Class Vendor1
 
     Function GetAlertScript(ByVal message As String) As String
         ' Single quotes are escaped so that the message cannot end the JavaScript string early.
-        Return "alert('" & message.Replace("'", "\'") & "');"
+        Return "alert('" & message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") & "');"
     End Function
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click

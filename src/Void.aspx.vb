@@ -76,7 +76,7 @@ Public Class Void
     End Sub
 
     Public Function GetAlertScript(ByVal message As String) As String
-        Return "alert('" + message.Replace("'", "\'") + "');"
+        Return "alert('" + message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") + "');"
     End Function
     Public Sub mBindDropDownList1()
         Dim addItem As New ListItem

@@ -217,7 +217,7 @@ Public Class CardDetail
     End Sub
 
     Function GetAlertScript(ByVal message As String) As String
-        Return "alert('" & message.Replace("'", "\'") & "');"
+        Return "alert('" & message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") & "');"
     End Function
 
     Sub DisplayPopup(ByVal url As String, ByVal options As String)

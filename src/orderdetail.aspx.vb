@@ -154,7 +154,7 @@ Public Class OrderDetail
 
     Function GetAlertScript(ByVal message As String) As String
         ' Single quotes are escaped so the message stays inside the quoted alert argument.
-        Return "alert('" & message.Replace("'", "\'") & "');"
+        Return "alert('" & message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") & "');"
     End Function
 
 End Class

@@ -140,6 +140,6 @@ Public Class BankDetail
     End Sub
     Public Function GetAlertScript(ByVal message As String) As String
         ' Single quotes are escaped so that the message stays inside the JavaScript string.
-        Return "alert('" & message.Replace("'", "\'") & "');"
+        Return "alert('" & message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") & "');"
     End Function
 End Class
