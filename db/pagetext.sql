@@ -102,7 +102,7 @@ INSERT INTO PageText (PageID, LangID, TextID, TextParamValue) VALUES
 (104,2,14,'From date'),       -- SearchOrder: Label1 (txtSelectStart)
 (104,2,15,'Address'),         -- DetailVendor: label2
 (104,2,16,'Mobile'),          -- DetailVendor: Label4
-(104,2,17,'To date');         -- SearchOrder: Label2 (txtSelecetEnd)
+(104,2,17,'To date');         -- SearchOrder: Label2 (txtSelectEnd)
 
 -- 105: otherfood1.aspx.vb
 -- Row 4 is Label3 (shown only with the one-day date box) and the header of grid col4, which the code comment calls
@@ -211,7 +211,7 @@ INSERT INTO PageText (PageID, LangID, TextID, TextParamValue) VALUES
 (111,2,5,'To'),               -- Label4 (date range)
 (111,2,6,'One day'),          -- RadioButton1
 (111,2,7,'Date range'),       -- RadioButton2
-(111,2,8,'Receipt no'),       -- grid col0 (RecieptNo; the total caption lands there)
+(111,2,8,'Receipt no'),       -- grid col0 (ReceiptNo; the total caption lands there)
 (111,2,9,'Paid by'),          -- grid col1 (PaidByName)
 (111,2,10,'Amount'),          -- grid col2
 (111,2,11,'Invalid date'),    -- alert
@@ -288,7 +288,7 @@ INSERT INTO PageText (PageID, LangID, TextID, TextParamValue) VALUES
 --   (row 12 & " By  " & pay type): "Payment" reads in all three.
 -- Row 13: PayType grid col2 (money) and Transaction grid col1 (quantity): "Amount".
 -- Row 16: PayDetail grid col2 (payment amount) and Transaction grid col2 (SalePrice): "Total".
--- PayDetail grid: col0 SaleDate, col1 RecieptNo, col2 Amount. Transaction grid: col0 ProductName, col1 Amount,
+-- PayDetail grid: col0 SaleDate, col1 ReceiptNo, col2 Amount. Transaction grid: col0 ProductName, col1 Amount,
 --   col2 SalePrice.
 INSERT INTO PageText (PageID, LangID, TextID, TextParamValue) VALUES
 (114,2,0,'OK'),               -- PayType: btnOK

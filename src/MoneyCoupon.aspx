@@ -15,7 +15,7 @@
 <asp:DataGrid id="DataGrid1" runat="server" AutoGenerateColumns="False" AllowPaging="True" PageSize="50"
   OnPageIndexChanged="pageDataGrid" HeaderStyle-ForeColor="White">
 <Columns>
-<asp:BoundColumn DataField="RecieptNo" />
+<asp:BoundColumn DataField="ReceiptNo" />
 <asp:BoundColumn DataField="PaidByName" />
 <asp:BoundColumn DataField="Amount" ItemStyle-HorizontalAlign="Right" />
 </Columns>

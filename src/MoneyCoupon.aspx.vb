@@ -179,7 +179,7 @@ Public Class MoneyCoupon
 
         Try
             dt = ClassWeb.ListDataMember(Cmd, oConn)
-            dt.Columns.Add(New DataColumn("RecieptNo", System.Type.GetType("System.String")))
+            dt.Columns.Add(New DataColumn("ReceiptNo", System.Type.GetType("System.String")))
             ' An empty result is still bound, so the grid clears rows left from an earlier search.
             If dt.Rows.Count = 0 Then
                 DisplayAlert("Data No Found!")
@@ -189,7 +189,7 @@ Public Class MoneyCoupon
                 Exit Sub
             End If
             For Icount = 0 To dt.Rows.Count - 1
-                dt.Rows(Icount).Item("RecieptNo") = ClassWeb.GentCode(dt.Rows(Icount).Item("TransactionID"), dt.Rows(Icount).Item("ComputerID"), oConn)
+                dt.Rows(Icount).Item("ReceiptNo") = ClassWeb.GentCode(dt.Rows(Icount).Item("TransactionID"), dt.Rows(Icount).Item("ComputerID"), oConn)
                 ' FORMAT returns text, so each amount is converted back to a number before
                 ' summing.
                 iTotal = iTotal + CDbl(dt.Rows(Icount).Item("Amount"))
@@ -197,7 +197,7 @@ Public Class MoneyCoupon
             ' The total is added as a data row, so the grid pages it like any other row. A total
             ' of 1234.5 is shown as "1,234.50".
             emptyRow = dt.NewRow
-            emptyRow("RecieptNo") = textTable.Rows(12).Item("TextParamValue")
+            emptyRow("ReceiptNo") = textTable.Rows(12).Item("TextParamValue")
             emptyRow("Amount") = Format(iTotal, "##,##0.00")
             dt.Rows.Add(emptyRow)
             DataGrid1.DataSource = dt

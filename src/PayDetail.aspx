@@ -8,7 +8,7 @@
   OnPageIndexChanged="pageDataGrid" HeaderStyle-ForeColor="White">
 <Columns>
 <asp:BoundColumn DataField="SaleDate" />
-<asp:BoundColumn DataField="RecieptNo" />
+<asp:BoundColumn DataField="ReceiptNo" />
 <asp:BoundColumn DataField="Amount" ItemStyle-HorizontalAlign="Right" />
 </Columns>
 </asp:DataGrid>

@@ -81,10 +81,10 @@ Public Class PayDetail
             End If
             Label1.Text = textTable.Rows(2)("TextParamValue") & " " & dt.Rows(0)("ProductLevelName") & "<BR>" & textTable.Rows(12)("TextParamValue") & " " & dt.Rows(0)("PayType")
             dt2 = dt.Copy
-            dt2.Columns.Add(New DataColumn("RecieptNo", Type.GetType("System.String")))
+            dt2.Columns.Add(New DataColumn("ReceiptNo", Type.GetType("System.String")))
             For i = 0 To dt.Rows.Count - 1
-                dt2.Rows(i).Item("RecieptNo") = SYNClass.ClassWeb.GentCode(dt.Rows(i).Item("TransactionID"), dt.Rows(i).Item("ComputerID"), oConn)
-                dt2.Rows(i).Item("RecieptNo") = getUsr.getAHrefPopUp(dt2.Rows(i)("RecieptNo"), "Transaction.aspx?TransactionID=" & dt2.Rows(i)("TransactionID") & "&ComputerID=" & dt2.Rows(i)("ComputerID"), 380, 450)
+                dt2.Rows(i).Item("ReceiptNo") = SYNClass.ClassWeb.GentCode(dt.Rows(i).Item("TransactionID"), dt.Rows(i).Item("ComputerID"), oConn)
+                dt2.Rows(i).Item("ReceiptNo") = getUsr.getAHrefPopUp(dt2.Rows(i)("ReceiptNo"), "Transaction.aspx?TransactionID=" & dt2.Rows(i)("TransactionID") & "&ComputerID=" & dt2.Rows(i)("ComputerID"), 380, 450)
                 total = total + dt.Rows(i).Item("Amount")
             Next i
             'Add Group Total------------------------------------------------------------------------------------------------------------------------------------------

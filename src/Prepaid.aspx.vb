@@ -23,7 +23,7 @@ Public Class Prepaid
     Protected WithEvents txtByCardNo As System.Web.UI.WebControls.TextBox
     Protected WithEvents txtByMemberCode As System.Web.UI.WebControls.TextBox
     Protected WithEvents Label3 As System.Web.UI.WebControls.Label
-    Protected WithEvents txtByMoBile As System.Web.UI.WebControls.TextBox
+    Protected WithEvents txtByMobile As System.Web.UI.WebControls.TextBox
     Protected WithEvents txtByPhone As System.Web.UI.WebControls.TextBox
     Protected WithEvents Label2 As System.Web.UI.WebControls.Label
     Protected WithEvents txtByLastName As System.Web.UI.WebControls.TextBox
@@ -224,8 +224,8 @@ Public Class Prepaid
             mTemp1 = " And m.MemberTelephone Like '" & SqlText(txtByPhone.Text) & "%'"
             mStrSQL += mTemp1
         End If
-        If txtByMoBile.Text <> "" Then
-            mTemp1 = " And  m.MemberMobile Like '" & SqlText(txtByMoBile.Text) & "%'"
+        If txtByMobile.Text <> "" Then
+            mTemp1 = " And  m.MemberMobile Like '" & SqlText(txtByMobile.Text) & "%'"
             mStrSQL += mTemp1
         End If
         If txtByMemberCode.Text <> "" Then
@@ -246,7 +246,7 @@ Public Class Prepaid
         txtByName.Enabled = False
         txtByLastName.Enabled = False
         txtByPhone.Enabled = False
-        txtByMoBile.Enabled = False
+        txtByMobile.Enabled = False
         txtByMemberCode.Enabled = False
         txtByCardNo.Enabled = False
         btnSubmit1.Enabled = False
@@ -257,7 +257,7 @@ Public Class Prepaid
         txtByName.Enabled = True
         txtByLastName.Enabled = True
         txtByPhone.Enabled = True
-        txtByMoBile.Enabled = True
+        txtByMobile.Enabled = True
         txtByMemberCode.Enabled = True
         txtByCardNo.Enabled = True
         btnSubmit1.Enabled = True

@@ -77,11 +77,11 @@ Public Class SearchCriteria
         If Not IsPostBack Then
             mBindDropDownList1()
             mBindDropDownList2()
-            mBinDropDownList3()
-            mBinDropDownList4()
+            mBindDropDownList3()
+            mBindDropDownList4()
 
-            mBinDropDownList5()
-            mBinDropDownList6()
+            mBindDropDownList5()
+            mBindDropDownList6()
 
             CloseAll()
             txtSelectDate.Enabled = True
@@ -162,10 +162,10 @@ Public Class SearchCriteria
     Public Sub SelectShop(ByVal sender As Object, ByVal e As System.EventArgs)
         Label1.Text = DropDownList1.SelectedValue.ToString
         mBindDropDownList2()
-        mBinDropDownList3()
-        mBinDropDownList4()
-        mBinDropDownList5()
-        mBinDropDownList6()
+        mBindDropDownList3()
+        mBindDropDownList4()
+        mBindDropDownList5()
+        mBindDropDownList6()
     End Sub
 
     Public Sub mBindDropDownList1()
@@ -224,11 +224,11 @@ Public Class SearchCriteria
         End Try
     End Sub
 
-    Public Sub mBinDropDownList3()
+    Public Sub mBindDropDownList3()
         mBindDropDownListYear(DropDownList3)
     End Sub
 
-    Public Sub mBinDropDownList4()
+    Public Sub mBindDropDownList4()
         mBindDropDownListYear(DropDownList4)
     End Sub
 
@@ -259,7 +259,7 @@ Public Class SearchCriteria
         End Try
     End Sub
 
-    Public Sub mBinDropDownList5()
+    Public Sub mBindDropDownList5()
         Dim objItem As New ListItem
         Dim strSQL As String = "Select DISTINCT ProductGroupID,ProductGroupName From ProductGroup  Where not (Deleted = 1) And ProductlevelID =" & SqlNumber(DropDownList1.SelectedValue.ToString) & ";"
         Dim textGetAll As String
@@ -292,7 +292,7 @@ Public Class SearchCriteria
         End Try
     End Sub
 
-    Public Sub mBinDropDownList6()
+    Public Sub mBindDropDownList6()
         Dim objItem As New ListItem
         Dim strSQL As String = "Select DISTINCT ProductDeptID,ProductDeptName From ProductDept pd,ProductGroup pg  Where not (pd.Deleted = 1) And pd.ProductGroupID = pg.ProductGroupID " & _
                                 "  And pg.ProductlevelID =" & SqlNumber(DropDownList1.SelectedValue.ToString) & " And pd.ProductGroupID = " & SqlNumber(DropDownList5.SelectedValue.ToString) & ";"
@@ -329,7 +329,7 @@ Public Class SearchCriteria
     End Sub
 
     Public Sub mSelectDropDownList5(ByVal sender As Object, ByVal e As System.EventArgs)
-        mBinDropDownList6()
+        mBindDropDownList6()
     End Sub
 #End Region
 

@@ -14,7 +14,7 @@
 <asp:TextBox id="txtSearch" runat="server" />
 </asp:Panel>
 <asp:Label id="Label1" runat="server" /> <asp:TextBox id="txtSelectStart" runat="server" />
-<asp:Label id="Label2" runat="server" /> <asp:TextBox id="txtSelecetEnd" runat="server" /><br>
+<asp:Label id="Label2" runat="server" /> <asp:TextBox id="txtSelectEnd" runat="server" /><br>
 <asp:Button id="btnOK" runat="server" /> <asp:Button id="btnCancel" runat="server" />
 <asp:DataGrid id="DataGrid1" runat="server" AutoGenerateColumns="False" AllowPaging="True" PageSize="50"
   AllowSorting="True" OnPageIndexChanged="pageDataGrid" OnSortCommand="SortDataGrid">

@@ -14,7 +14,7 @@ Public Class SearchOrder
     Protected WithEvents Panel1 As System.Web.UI.WebControls.Panel
     Protected WithEvents Panel2 As System.Web.UI.WebControls.Panel
     Protected WithEvents txtSelectStart As System.Web.UI.WebControls.TextBox
-    Protected WithEvents txtSelecetEnd As System.Web.UI.WebControls.TextBox
+    Protected WithEvents txtSelectEnd As System.Web.UI.WebControls.TextBox
     Protected WithEvents btnOK As System.Web.UI.WebControls.Button
     Protected WithEvents btnCancel As System.Web.UI.WebControls.Button
     Protected WithEvents Label1 As System.Web.UI.WebControls.Label
@@ -404,7 +404,7 @@ Public Class SearchOrder
 
     Public Function ChkDate() As String
         Dim ss As String
-        ss = SYNClass.ClassWeb.SelectManyDate(txtSelectStart.Text, txtSelecetEnd.Text, " And dm.DocumentDate >=", "  And dm.DocumentDate <=")
+        ss = SYNClass.ClassWeb.SelectManyDate(txtSelectStart.Text, txtSelectEnd.Text, " And dm.DocumentDate >=", "  And dm.DocumentDate <=")
         If ss = "xxx" Then
             Return "xxx"
         Else

@@ -11,7 +11,7 @@
 <tr><td><asp:Label id="Label1" runat="server" Enabled="False" /></td><td><asp:TextBox id="txtByName" runat="server" Enabled="False" /></td></tr>
 <tr><td><asp:Label id="Label4" runat="server" Enabled="False" /></td><td><asp:TextBox id="txtByLastName" runat="server" Enabled="False" /></td></tr>
 <tr><td><asp:Label id="Label3" runat="server" Enabled="False" /></td><td><asp:TextBox id="txtByPhone" runat="server" Enabled="False" /></td></tr>
-<tr><td><asp:Label id="Label2" runat="server" Enabled="False" /></td><td><asp:TextBox id="txtByMoBile" runat="server" Enabled="False" /></td></tr>
+<tr><td><asp:Label id="Label2" runat="server" Enabled="False" /></td><td><asp:TextBox id="txtByMobile" runat="server" Enabled="False" /></td></tr>
 <tr><td><asp:Label id="Label5" runat="server" Enabled="False" /></td><td><asp:TextBox id="txtByMemberCode" runat="server" Enabled="False" /></td></tr>
 <tr><td><asp:Label id="Label6" runat="server" Enabled="False" /></td><td><asp:TextBox id="txtByCardNo" runat="server" Enabled="False" /></td></tr>
 </table>

@@ -149,13 +149,13 @@ Partial Public Class SmartCard
     Protected WithEvents txtByPhone As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
-    '''txtByMoBile control.
+    '''txtByMobile control.
     '''</summary>
     '''<remarks>
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents txtByMoBile As Global.System.Web.UI.WebControls.TextBox
+    Protected WithEvents txtByMobile As Global.System.Web.UI.WebControls.TextBox
 
     '''<summary>
     '''txtByMemberCode control.

@@ -51,7 +51,7 @@ Public Class SmartCard
         txtByName.Enabled = False
         txtByLastName.Enabled = False
         txtByPhone.Enabled = False
-        txtByMoBile.Enabled = False
+        txtByMobile.Enabled = False
         txtByMemberCode.Enabled = False
         txtByCardNo.Enabled = False
 
@@ -71,7 +71,7 @@ Public Class SmartCard
         txtByName.Enabled = True
         txtByLastName.Enabled = True
         txtByPhone.Enabled = True
-        txtByMoBile.Enabled = True
+        txtByMobile.Enabled = True
         txtByMemberCode.Enabled = True
         txtByCardNo.Enabled = True
 
@@ -190,8 +190,8 @@ Public Class SmartCard
         End If
 
         'Search by Mobile-----------------
-        If Me.txtByMoBile.Text <> "" Then
-            mStr = " And  m.MemberMobile Like '" & SqlText(txtByMoBile.Text) & "%'"
+        If Me.txtByMobile.Text <> "" Then
+            mStr = " And  m.MemberMobile Like '" & SqlText(txtByMobile.Text) & "%'"
             mString = mString & mStr
         End If
 

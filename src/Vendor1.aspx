@@ -18,7 +18,7 @@
 </table>
 <asp:Panel id="Panel1" runat="server">
 <asp:DataGrid id="DataGrid1" runat="server" AutoGenerateColumns="False" AllowPaging="True" PageSize="50"
-  OnPageIndexChanged="pageDataGird">
+  OnPageIndexChanged="pageDataGrid">
 <Columns>
 <asp:BoundColumn DataField="DocumentDate" />
 <asp:BoundColumn DataField="VendorName" />

@@ -424,7 +424,7 @@ Public Class Vendor1
     ''' Paging rebuilds the query from the current control values, so filters changed without
     ''' pressing OK also take effect here.
     ''' </summary>
-    Sub pageDataGird(ByVal source As System.Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs)
+    Sub pageDataGrid(ByVal source As System.Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs)
         DataGrid1.CurrentPageIndex = e.NewPageIndex
         mBindData()
     End Sub

@@ -918,13 +918,13 @@ Public Class Void
     End Sub
     Function ChkDataRadioButton3() As String
 
-        Dim pStrhop, pStrTransaction, pStrGroup, pStrDept As String
+        Dim pStrShop, pStrTransaction, pStrGroup, pStrDept As String
 
         If DropDownList1.SelectedValue.ToString = 999 Then
             Return "xxxxx"
         End If
 
-        pStrhop = " And pg.ProductLevelID = " & DropDownList1.SelectedValue.ToString
+        pStrShop = " And pg.ProductLevelID = " & DropDownList1.SelectedValue.ToString
 
         If RadioButton1.Checked = True Then
             If txtSelectDate1.Text = "" Then
@@ -959,18 +959,18 @@ Public Class Void
 
         End If
 
-        ChkDataRadioButton3 = pStrTransaction & pStrGroup & pStrDept & pStrhop
+        ChkDataRadioButton3 = pStrTransaction & pStrGroup & pStrDept & pStrShop
 
     End Function
     Function ChkDataRadioButton4() As String
 
-        Dim pStrhop, pStrTransaction, pStrGroup, pStrDept As String
+        Dim pStrShop, pStrTransaction, pStrGroup, pStrDept As String
 
         If DropDownList1.SelectedValue.ToString = 999 Then
             Return "xxxxx"
         End If
 
-        pStrhop = " And pg.ProductLevelID = " & DropDownList1.SelectedValue.ToString
+        pStrShop = " And pg.ProductLevelID = " & DropDownList1.SelectedValue.ToString
 
         If RadioButton1.Checked = True Then
             If txtSelectDate1.Text = "" Then
@@ -1005,18 +1005,18 @@ Public Class Void
 
         End If
 
-        ChkDataRadioButton4 = pStrTransaction & pStrGroup & pStrDept & pStrhop
+        ChkDataRadioButton4 = pStrTransaction & pStrGroup & pStrDept & pStrShop
 
     End Function
     Function ChkDataRadioButton5() As String
 
-        Dim pStrhop, pStrTransaction, pStrGroup As String
+        Dim pStrShop, pStrTransaction, pStrGroup As String
 
         If DropDownList1.SelectedValue.ToString = 999 Then
             Return "xxxxx"
         End If
 
-        pStrhop = " And pg.ProductLevelID = " & DropDownList1.SelectedValue.ToString
+        pStrShop = " And pg.ProductLevelID = " & DropDownList1.SelectedValue.ToString
 
         If RadioButton1.Checked = True Then
             If txtSelectDate1.Text = "" Then
@@ -1045,18 +1045,18 @@ Public Class Void
         End If
 
 
-        ChkDataRadioButton5 = pStrTransaction & pStrGroup & pStrhop
+        ChkDataRadioButton5 = pStrTransaction & pStrGroup & pStrShop
 
     End Function
     Function mChkDataRadioButton3() As String
 
-        Dim pStrhop, pStrTransaction As String
+        Dim pStrShop, pStrTransaction As String
 
         If DropDownList1.SelectedValue.ToString = 999 Then
             Return "xxxxx"
         End If
 
-        pStrhop = " And ot.ShopID = " & DropDownList1.SelectedValue.ToString
+        pStrShop = " And ot.ShopID = " & DropDownList1.SelectedValue.ToString
 
         If RadioButton1.Checked = True Then
             If txtSelectDate1.Text = "" Then
@@ -1073,18 +1073,18 @@ Public Class Void
             pStrTransaction = ClassWeb.SelectManyDate(txtSelectDateStart.Text, txtSelectDateEnd.Text, " And odd.SaleDate >= ", " And odd.SaleDate <= ")
         End If
 
-        mChkDataRadioButton3 = pStrTransaction & pStrhop
+        mChkDataRadioButton3 = pStrTransaction & pStrShop
 
     End Function
     Function mChkDataRadioButton4() As String
 
-        Dim pStrhop, pStrTransaction As String
+        Dim pStrShop, pStrTransaction As String
 
         If DropDownList1.SelectedValue.ToString = 999 Then
             Return "xxxxxx"
         End If
 
-        pStrhop = " And ot.ShopID = " & DropDownList1.SelectedValue.ToString
+        pStrShop = " And ot.ShopID = " & DropDownList1.SelectedValue.ToString
 
         If RadioButton1.Checked = True Then
             If txtSelectDate1.Text = "" Then
@@ -1101,18 +1101,18 @@ Public Class Void
             pStrTransaction = ClassWeb.SelectManyDate(txtSelectDateStart.Text, txtSelectDateEnd.Text, " And odd.SaleDate >= ", " And odd.SaleDate <= ")
         End If
 
-        mChkDataRadioButton4 = pStrTransaction & pStrhop
+        mChkDataRadioButton4 = pStrTransaction & pStrShop
 
     End Function
     Function mChkDataRadioButton5() As String
 
-        Dim pStrhop, pStrTransaction As String
+        Dim pStrShop, pStrTransaction As String
 
         If DropDownList1.SelectedValue.ToString = 999 Then
             Return "xxxxx"
         End If
 
-        pStrhop = " And ot.ShopID = " & DropDownList1.SelectedValue.ToString
+        pStrShop = " And ot.ShopID = " & DropDownList1.SelectedValue.ToString
 
         If RadioButton1.Checked = True Then
             If txtSelectDate1.Text = "" Then
@@ -1129,7 +1129,7 @@ Public Class Void
             pStrTransaction = ClassWeb.SelectManyDate(txtSelectDateStart.Text, txtSelectDateEnd.Text, " And odd.SaleDate >= ", " And odd.SaleDate <= ")
         End If
 
-        mChkDataRadioButton5 = pStrTransaction & pStrhop
+        mChkDataRadioButton5 = pStrTransaction & pStrShop
 
     End Function
 End Class

@@ -51,7 +51,7 @@ Public Class CardReportTests
         For Each list In {"SmartCard.aspx", "Prepaid.aspx"}
             Dim page As New Browser
             page.Open(list)
-            Assert.Contains(">Mobile</span></td><td><input type=""text"" name=""txtByMoBile""", page.Html)
+            Assert.Contains(">Mobile</span></td><td><input type=""text"" name=""txtByMobile""", page.Html)
             Assert.Contains(">Last name</span></td><td><input type=""text"" name=""txtByLastName""", page.Html)
             page.Post(If(list = "SmartCard.aspx", "btnSelect", "btnShow"), "Search")
             Assert.Contains("Phone Card no Name Mobile Member code", page.Text)

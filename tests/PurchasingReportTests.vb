@@ -25,7 +25,7 @@ Public Class PurchasingReportTests
         page.Open("SearchOrder.aspx")
         page.PostBack("DropDownList1", "DropDownList1", "900")
         page.PostBack("DropDownList2", "DropDownList2", "900")
-        page.Post("ListBox1", "900", "ListBox1", "901", "txtSelectStart", "1/3/2026", "txtSelecetEnd", "31/3/2026", "btnOK", "OK")
+        page.Post("ListBox1", "900", "ListBox1", "901", "txtSelectStart", "1/3/2026", "txtSelectEnd", "31/3/2026", "btnOK", "OK")
         Assert.Contains("Siam Oils Malee Srisuk 02-555-0901 Coconut oil 02 Mar 2026 120.00 GR032026/0021", page.Text)
         Assert.Contains("Herb House Somchai Jaidee 02-555-0902 Almond oil 09 Mar 2026 250.50 GR032026/0023", page.Text)
         Assert.Contains("href=""DetailVendor.aspx?VendorID=900""", page.Html)
@@ -53,7 +53,7 @@ Public Class PurchasingReportTests
     <Fact>
     Public Sub SearchOrderNextPageGoesOnInTheSameOrder()
         Dim page = OpenSearchOrderByName()
-        page.Post("txtSearch", "Paging towel", "txtSelectStart", "1/7/2026", "txtSelecetEnd", "31/8/2026", "btnOK", "OK")
+        page.Post("txtSearch", "Paging towel", "txtSelectStart", "1/7/2026", "txtSelectEnd", "31/8/2026", "btnOK", "OK")
         Assert.Equal(50, Regex.Matches(page.Text, "Paging towel").Count)
         Assert.Contains("Paging towel 00", page.Text)
         page.Click("&gt;")
@@ -66,7 +66,7 @@ Public Class PurchasingReportTests
         Dim page = OpenSearchOrderByName()
         page.Post("txtSearch", "", "btnOK", "OK")
         Assert.Contains("alert('Please select a material or enter a name')", page.Html)
-        page.Post("txtSearch", "oil", "txtSelectStart", "5/3/2026", "txtSelecetEnd", "1/3/2026", "btnOK", "OK")
+        page.Post("txtSearch", "oil", "txtSelectStart", "5/3/2026", "txtSelectEnd", "1/3/2026", "btnOK", "OK")
         Assert.Contains("alert('Invalid date')", page.Html)
     End Sub
 
