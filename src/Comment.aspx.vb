@@ -58,14 +58,14 @@ Public Class Comment
     End Function
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim dtliststaff As New DataTable
-        Dim drinsertstaffid As DataRow
+        Dim dtComment As New DataTable
+        Dim drComment As DataRow
         Dim tStrSQL As String
         Dim tmp As String
         Dim oTrans As OdbcTransaction
 
 
-        dtliststaff.Columns.Add(New DataColumn("Comment", Type.GetType("System.String")))
+        dtComment.Columns.Add(New DataColumn("Comment", Type.GetType("System.String")))
 
         oConn = oMyConn.EstablishConnection
 
@@ -89,15 +89,15 @@ Public Class Comment
         Try
             dt = ClassWeb.ListDataMember(pStrSQL, oConn)
 
-            dtliststaff.Clear()
+            dtComment.Clear()
 
             For i = 0 To dt.Rows.Count - 1
-                drinsertstaffid = dtliststaff.NewRow
+                drComment = dtComment.NewRow
 
-                drinsertstaffid.Item("Comment") = textTable.Rows(27).Item("TextParamValue") & i & "<BR>" & Server.HtmlEncode(Convert.ToString(dt.Rows(i).Item("Comment"))) & "<BR>" & dt.Rows(i).Item("CommentDate")
-                dtliststaff.Rows.Add(drinsertstaffid)
+                drComment.Item("Comment") = textTable.Rows(27).Item("TextParamValue") & i & "<BR>" & Server.HtmlEncode(Convert.ToString(dt.Rows(i).Item("Comment"))) & "<BR>" & dt.Rows(i).Item("CommentDate")
+                dtComment.Rows.Add(drComment)
             Next
-            DataGrid1.DataSource = dtliststaff
+            DataGrid1.DataSource = dtComment
             DataGrid1.DataBind()
 
         Catch ex As Exception
@@ -114,9 +114,8 @@ Public Class Comment
 
     Private Sub btnInsert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnInsert.Click
         Dim oTrans As OdbcTransaction
-        Dim drinsertstaffid As DataRow
-        Dim dtliststaff As New DataTable
-        Dim Getson As Integer
+        Dim drComment As DataRow
+        Dim dtComment As New DataTable
 
         If Trim(txtComment.Text) = "" Then
             DisplayAlert(textTable.Rows(18).Item("TextParamValue"))
@@ -129,22 +128,22 @@ Public Class Comment
         Try
 
 
-            Getson = ClassWeb.InsertDataMember(pStrSQL, oConn, oTrans)
+            ClassWeb.InsertDataMember(pStrSQL, oConn, oTrans)
             oTrans.Commit()
 
             pStrSQL = "Select Comment,DATE_FORMAT(CommentDate,'%d %b %Y') as CommentDate From MemberComment Where AppointmentID = '" & EscapeSql(ViewState("AppointmentID")) & "'"
 
 
             dt = ClassWeb.ListDataMember(pStrSQL, oConn)
-            dtliststaff.Columns.Add(New DataColumn("Comment", Type.GetType("System.String")))
+            dtComment.Columns.Add(New DataColumn("Comment", Type.GetType("System.String")))
 
             For i = 0 To dt.Rows.Count - 1
-                drinsertstaffid = dtliststaff.NewRow
+                drComment = dtComment.NewRow
 
-                drinsertstaffid.Item("Comment") = textTable.Rows(27).Item("TextParamValue") & i & "<BR>" & Server.HtmlEncode(Convert.ToString(dt.Rows(i).Item("Comment"))) & "<BR>" & dt.Rows(i).Item("CommentDate")
-                dtliststaff.Rows.Add(drinsertstaffid)
+                drComment.Item("Comment") = textTable.Rows(27).Item("TextParamValue") & i & "<BR>" & Server.HtmlEncode(Convert.ToString(dt.Rows(i).Item("Comment"))) & "<BR>" & dt.Rows(i).Item("CommentDate")
+                dtComment.Rows.Add(drComment)
             Next
-            DataGrid1.DataSource = dtliststaff
+            DataGrid1.DataSource = dtComment
             DataGrid1.DataBind()
 
 

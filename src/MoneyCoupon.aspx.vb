@@ -158,7 +158,7 @@ Public Class MoneyCoupon
 
     Sub mBindData()
         Dim sdate, Cmd As String
-        Dim emptyRow As DataRow
+        Dim totalRow As DataRow
         Dim Icount As Integer
         Dim iTotal As Double
         If RadioButton1.Checked = True Then
@@ -196,10 +196,10 @@ Public Class MoneyCoupon
             Next
             ' The total is added as a data row, so the grid pages it like any other row. A total
             ' of 1234.5 is shown as "1,234.50".
-            emptyRow = dt.NewRow
-            emptyRow("ReceiptNo") = textTable.Rows(12).Item("TextParamValue")
-            emptyRow("Amount") = Format(iTotal, "##,##0.00")
-            dt.Rows.Add(emptyRow)
+            totalRow = dt.NewRow
+            totalRow("ReceiptNo") = textTable.Rows(12).Item("TextParamValue")
+            totalRow("Amount") = Format(iTotal, "##,##0.00")
+            dt.Rows.Add(totalRow)
             DataGrid1.DataSource = dt
             DataGrid1.DataBind()
             oConn.Close()

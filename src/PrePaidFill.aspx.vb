@@ -201,7 +201,7 @@ Public Class PrePaidFill
     Dim i As Integer
     Sub mBindData()
         Dim dr As DataRow
-        Dim intTotalAmount As Double
+        Dim dblTotalAmount As Double
         Dim dtReport As New DataTable
         dtReport.Columns.Add(New DataColumn("ProductLevelName", Type.GetType("System.String")))
         dtReport.Columns.Add(New DataColumn("Status", Type.GetType("System.String")))
@@ -282,14 +282,14 @@ Public Class PrePaidFill
                         dtReport.Rows.Add(dr)
                     End If
                     ' The total adds signed amounts, so 100 and -50 give 50.00.
-                    intTotalAmount += CDbl(dt.Rows(i).Item("Amount"))
+                    dblTotalAmount += CDbl(dt.Rows(i).Item("Amount"))
                 Next
 
                 dr = dtReport.NewRow
                 ' The total row puts its label, wrapped in a red font tag, in the member code
                 ' cell. The other cells stay empty except Amount.
                 dr.Item("MemberCode") = "<font color='#FF0000'>" & textTable.Rows(5).Item("TextParamValue") & "</font>"
-                dr.Item("Amount") = Format(CDbl(intTotalAmount), "##,##0.00")
+                dr.Item("Amount") = Format(dblTotalAmount, "##,##0.00")
                 dtReport.Rows.Add(dr)
 
                 DataGrid1.DataSource = dtReport

@@ -150,7 +150,7 @@ Public Class Prepaid
 
             Dim i As Integer
             Dim myRows As DataRow
-            Dim gCRMonth As Double
+            Dim dblTotalAmount As Double
             ' An empty result is bound as it is, with no grand total row.
             If (vDT.Rows.Count() = 0) Then
                 DataGrid1.DataSource = vDT
@@ -161,7 +161,7 @@ Public Class Prepaid
                 ' Sum before the next line replaces the amount with link HTML. The value is
                 ' FORMAT's text, such as "1,234.50", and is converted to Double implicitly using
                 ' the current culture.
-                gCRMonth += vDT.Rows(i).Item("CurrentAmountMoney")
+                dblTotalAmount += vDT.Rows(i).Item("CurrentAmountMoney")
                 ' The amount becomes a link that opens the card detail in a 750x600 popup, keyed
                 ' by this row's CardID and MemberID.
                 vDT.Rows(i).Item("CurrentAmountMoney") = getUsr.getAHrefPopUp(vDT.Rows(i).Item("CurrentAmountMoney"), "CardDetail2.aspx?CardID=" & vDT.Rows(i).Item("CardID") & "&MemberID=" & vDT.Rows(i).Item("MemberID"), 750, 600)
@@ -174,7 +174,7 @@ Public Class Prepaid
                 ' the amount, so its other columns stay empty.
                 myRows.Item("CardNo") = "<font color='#FF0000'>" & textTable.Rows(0).Item("TextParamValue") & "</font>"
                 ' For example, 1234.5 is shown as "1,234.50".
-                myRows.Item("CurrentAmountMoney") = Format(gCRMonth, "##,##0.00")
+                myRows.Item("CurrentAmountMoney") = Format(dblTotalAmount, "##,##0.00")
                 vDT.Rows.Add(myRows)
                 DataGrid1.DataSource = vDT
                 DataGrid1.DataBind()

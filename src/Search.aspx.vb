@@ -54,14 +54,14 @@ Public Class Search
         Dim strTelValue As String = EscapeSql(txtTel.Text)
 
         If txtName.Text = "" Then
-            strLastName = ""
-        Else
-            strLastName = " And ((FirstName Like '" + strNameValue + "%') OR (FirstName Like '%" + strNameValue + "') OR (FirstName Like '%" + strNameValue + "%'))"
-        End If
-        If txtLast.Text = "" Then
             strFirstName = ""
         Else
-            strFirstName = " And ((LastName Like '" + strLastValue + "%') OR (LastName Like '%" + strLastValue + "') OR (LastName Like '%" + strLastValue + "%'))"
+            strFirstName = " And ((FirstName Like '" + strNameValue + "%') OR (FirstName Like '%" + strNameValue + "') OR (FirstName Like '%" + strNameValue + "%'))"
+        End If
+        If txtLast.Text = "" Then
+            strLastName = ""
+        Else
+            strLastName = " And ((LastName Like '" + strLastValue + "%') OR (LastName Like '%" + strLastValue + "') OR (LastName Like '%" + strLastValue + "%'))"
         End If
         If txtTel.Text = "" Then
             strTelephone = ""
@@ -69,32 +69,32 @@ Public Class Search
             strTelephone = " And ((Telephone Like '" + strTelValue + "%') OR (Telephone Like '%" + strTelValue + "') OR (Telephone Like '%" + strTelValue + "%'))"
         End If
 
-        If strLastName = "" And strFirstName = "" And strTelephone = "" Then
+        If strFirstName = "" And strLastName = "" And strTelephone = "" Then
             ' No name, last name or phone: every appointment, within the insert dates when given.
             strSearch = " 1=1"
         End If
-        If strLastName <> "" And strFirstName = "" And strTelephone = "" Then
+        If strFirstName <> "" And strLastName = "" And strTelephone = "" Then
             strSearch = "((FirstName Like '" + strNameValue + "%') OR (FirstName Like '%" + strNameValue + "') OR (FirstName Like '%" + strNameValue + "%'))"
         End If
 
-        If strLastName <> "" And strFirstName <> "" And strTelephone = "" Then
-            strSearch = "((FirstName Like '" + strNameValue + "%') OR (FirstName Like '%" + strNameValue + "') OR (FirstName Like '%" + strNameValue + "%'))" + strFirstName
+        If strFirstName <> "" And strLastName <> "" And strTelephone = "" Then
+            strSearch = "((FirstName Like '" + strNameValue + "%') OR (FirstName Like '%" + strNameValue + "') OR (FirstName Like '%" + strNameValue + "%'))" + strLastName
         End If
-        If strLastName <> "" And strFirstName <> "" And strTelephone <> "" Then
-            strSearch = "((FirstName Like '" + strNameValue + "%') OR (FirstName Like '%" + strNameValue + "') OR (FirstName Like '%" + strNameValue + "%'))" + strFirstName + strTelephone
+        If strFirstName <> "" And strLastName <> "" And strTelephone <> "" Then
+            strSearch = "((FirstName Like '" + strNameValue + "%') OR (FirstName Like '%" + strNameValue + "') OR (FirstName Like '%" + strNameValue + "%'))" + strLastName + strTelephone
         End If
 
-        If strLastName <> "" And strFirstName = "" And strTelephone <> "" Then
+        If strFirstName <> "" And strLastName = "" And strTelephone <> "" Then
             strSearch = "((FirstName Like '" + strNameValue + "%') OR (FirstName Like '%" + strNameValue + "') OR (FirstName Like '%" + strNameValue + "%'))" + strTelephone
         End If
-        If strLastName = "" And strFirstName <> "" And strTelephone <> "" Then
+        If strFirstName = "" And strLastName <> "" And strTelephone <> "" Then
             strSearch = "((LastName Like '" + strLastValue + "%') OR (LastName Like '%" + strLastValue + "') OR (LastName Like '%" + strLastValue + "%'))" + strTelephone
         End If
 
-        If strLastName = "" And strFirstName <> "" And strTelephone = "" Then
+        If strFirstName = "" And strLastName <> "" And strTelephone = "" Then
             strSearch = "((LastName Like '" + strLastValue + "%') OR (LastName Like '%" + strLastValue + "') OR (LastName Like '%" + strLastValue + "%'))"
         End If
-        If strLastName = "" And strFirstName = "" And strTelephone <> "" Then
+        If strFirstName = "" And strLastName = "" And strTelephone <> "" Then
             strSearch = "((Telephone Like '" + strTelValue + "%') OR (Telephone Like '%" + strTelValue + "') OR (Telephone Like '%" + strTelValue + "%'))"
         End If
 

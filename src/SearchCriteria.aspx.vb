@@ -88,12 +88,12 @@ Public Class SearchCriteria
             txtSelectDate.Text = Today()
         End If
 
-        Dim mySupplierBGColor As String = GlobalParam.AdminBGColor
-        If mySupplierBGColor = "" Then
+        Dim strBGColor As String = GlobalParam.AdminBGColor
+        If strBGColor = "" Then
         Else
-            mySupplierBGColor = "&H" & Mid(mySupplierBGColor, 2)
-            DataGrid1.HeaderStyle.BackColor = Color.FromArgb(mySupplierBGColor)
-            DataGrid1.FooterStyle.BackColor = Color.FromArgb(mySupplierBGColor)
+            strBGColor = "&H" & Mid(strBGColor, 2)
+            DataGrid1.HeaderStyle.BackColor = Color.FromArgb(strBGColor)
+            DataGrid1.FooterStyle.BackColor = Color.FromArgb(strBGColor)
         End If
     End Sub
 

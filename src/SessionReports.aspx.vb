@@ -53,7 +53,7 @@ Public Class SessionReports
         Return "alert('" & message.Replace("\", "\\").Replace("'", "\'").Replace(vbCr, "\r").Replace(vbLf, "\n") & "');"
     End Function
     Sub mBindDropDownList1()
-        Dim dr As ListItem = New ListItem()
+        Dim listShop As ListItem = New ListItem()
         Dim strCmd As String = "Select ProductLevelID,ProductlevelName From ProductLevel Where (IsShop = 1 And not(ProductLevelID = 1) And Deleted = 0);"
         Try
             dt = SYNClass.ClassWeb.ListDataMember(strCmd, oConn)
@@ -64,19 +64,19 @@ Public Class SessionReports
                 Return
             End If
             DropDownList1.Items.Clear()
-            dr.Text = textTable.Rows(4)("TextParamValue")
+            listShop.Text = textTable.Rows(4)("TextParamValue")
             ' "999" stands for no shop chosen. btnOK_Click and ChkDropDownList test for it, so
             ' real ProductLevelIDs must never equal 999.
-            dr.Value = "999"
-            DropDownList1.Items.Add(dr)
+            listShop.Value = "999"
+            DropDownList1.Items.Add(listShop)
             If dt.Rows.Count = 0 Then Return
             For i = 0 To dt.Rows.Count - 1
-                dr = New ListItem
-                With dr
+                listShop = New ListItem
+                With listShop
                     .Value = dt.Rows(i)("ProductLevelID")
                     .Text = dt.Rows(i)("ProductlevelName")
                 End With
-                DropDownList1.Items.Add(dr)
+                DropDownList1.Items.Add(listShop)
             Next
             oConn.Close()
         Catch ex As Exception
@@ -149,8 +149,8 @@ Public Class SessionReports
     End Function
     Sub mBindData()
         Dim drow As DataRow, strSum As Double, dSumTotalPrice As Double, sCmd As String, strOpt As String
-        Dim strImg As String, ProductLevelNameSm As String, MoneySum As Double, ChargeSum As Double
-        Dim ddSum As Double, ddTotalPrice As Double, NetValue As Double, AmountSum2 As Double, strSumT As Double
+        Dim strGroupName As String, ProductLevelNameSm As String, ChargeSum As Double
+        Dim ddSum As Double, ddTotalPrice As Double, NetValue As Double, OtherAmountDiscount1 As Double, strSumT As Double
         Dim MemberDiscount1 As Double, StaffDiscount1 As Double, CouponDiscount1 As Double, OtherPercentDiscount1 As Double
         Dim VoucherDiscount1 As Double, PricePromotionDiscount1 As Double, EachProductOtherDiscount1 As Double
         Dim ServiceCharge1 As Double, sessionRows() As DataRow
@@ -247,17 +247,16 @@ Public Class SessionReports
                 dt1.Rows.Add(dr1)
                 dt01 = SYNClass.ClassWeb.ListDataMember(sCmd, oConn)
                 dt02 = SYNClass.ClassWeb.ListDataMember(strCmdT, oConn)
-                strImg = ""
+                strGroupName = ""
                 ' The department rows arrive sorted by group name, so rows of one group are
                 ' adjacent. The first row of each group adds a group total line. Every row, the
                 ' first of its group too, then adds a department line when PrintDeptForSession = 1.
                 For j = 0 To dt01.Rows.Count - 1
-                    If dt01.Rows(j)("ProductGroupName") <> strImg Then
+                    If dt01.Rows(j)("ProductGroupName") <> strGroupName Then
                         strSum = 0
                         strSumT = 0
                         dSumTotalPrice = 0
                         MemberDiscount1 = 0
-                        MoneySum = 0
                         PricePromotionDiscount1 = 0
                         StaffDiscount1 = 0
                         CouponDiscount1 = 0
@@ -265,9 +264,9 @@ Public Class SessionReports
                         OtherPercentDiscount1 = 0
                         EachProductOtherDiscount1 = 0
 
-                        ' strImg holds the current group name. Because it starts as "", the first
+                        ' strGroupName holds the current group name. Because it starts as "", the first
                         ' row always opens a group.
-                        strImg = dt01.Rows(j)("ProductGroupName")
+                        strGroupName = dt01.Rows(j)("ProductGroupName")
                         dr1 = dt1.NewRow
                         dr1("ProductGroupName") = dt01.Rows(j)("ProductGroupName")
                         For k = 0 To dt01.Rows.Count - 1
@@ -308,25 +307,18 @@ Public Class SessionReports
                 dr1("ProductLevelName") = textTable.Rows(10)("TextParamValue")
                 dt1.Rows.Add(dr1)
 
-                MoneySum = MemberDiscount1
                 sessionRows = dt1a.Select("SessionID = " & dt.Rows(i)("SessionID") & " And ComputerID = " & dt.Rows(i)("ComputerID"))
-                AmountSum2 = 0 : ServiceCharge1 = 0
+                OtherAmountDiscount1 = 0 : ServiceCharge1 = 0
                 If sessionRows.Length > 0 Then
-                    AmountSum2 = sessionRows(0)("OtherAmountDiscount")
+                    OtherAmountDiscount1 = sessionRows(0)("OtherAmountDiscount")
                     ServiceCharge1 = sessionRows(0)("ServiceCharge")
                 End If
-                StaffDiscount1 = StaffDiscount1
-                CouponDiscount1 = CouponDiscount1
-                OtherPercentDiscount1 = OtherPercentDiscount1
-                VoucherDiscount1 = VoucherDiscount1
-                PricePromotionDiscount1 = PricePromotionDiscount1
-                EachProductOtherDiscount1 = EachProductOtherDiscount1
                 If Not (ServiceCharge1 = 0) Then
                     ' Net is gross minus every discount and the other-amount discount, plus the
                     ' service charge. For example, 35.00 - 3.00 - 2.00 + 5.00 gives 35.00.
-                    NetValue = dSumTotalPrice - MoneySum - AmountSum2 - StaffDiscount1 - CouponDiscount1 - OtherPercentDiscount1 - VoucherDiscount1 - PricePromotionDiscount1 - EachProductOtherDiscount1 + ServiceCharge1
+                    NetValue = dSumTotalPrice - MemberDiscount1 - OtherAmountDiscount1 - StaffDiscount1 - CouponDiscount1 - OtherPercentDiscount1 - VoucherDiscount1 - PricePromotionDiscount1 - EachProductOtherDiscount1 + ServiceCharge1
                 Else
-                    NetValue = dSumTotalPrice - MoneySum - AmountSum2 - StaffDiscount1 - CouponDiscount1 - OtherPercentDiscount1 - VoucherDiscount1 - PricePromotionDiscount1 - EachProductOtherDiscount1
+                    NetValue = dSumTotalPrice - MemberDiscount1 - OtherAmountDiscount1 - StaffDiscount1 - CouponDiscount1 - OtherPercentDiscount1 - VoucherDiscount1 - PricePromotionDiscount1 - EachProductOtherDiscount1
                 End If
 
                 dr1 = dt1.NewRow
@@ -334,12 +326,12 @@ Public Class SessionReports
                 dr1("TotalPrice") = Format(dSumTotalPrice, "##,##0.00")
                 dt1.Rows.Add(dr1)
 
-                If Not (MoneySum = 0) Then
+                If Not (MemberDiscount1 = 0) Then
                     dr1 = dt1.NewRow
                     dr1("ProductGroupName") = "MemberDiscount"
                     ' The "(...)" format wraps the value in parentheses, so a discount of 3 shows
                     ' in red as "(3.00)". Zero discounts get no line at all.
-                    dr1("TotalPrice") = "<font color='#FF0000'>" & Format(MoneySum, "(##,##0.00)") & "</font>"
+                    dr1("TotalPrice") = "<font color='#FF0000'>" & Format(MemberDiscount1, "(##,##0.00)") & "</font>"
                     dt1.Rows.Add(dr1)
                 End If
 
@@ -386,10 +378,10 @@ Public Class SessionReports
                 End If
 
 
-                If Not (AmountSum2 = 0) Then
+                If Not (OtherAmountDiscount1 = 0) Then
                     dr1 = dt1.NewRow
                     dr1("ProductGroupName") = textTable.Rows(11)("TextParamValue")
-                    dr1("TotalPrice") = "<font color='#FF0000'>" & Format(AmountSum2, "(##,##0.00)") & "</font>"
+                    dr1("TotalPrice") = "<font color='#FF0000'>" & Format(OtherAmountDiscount1, "(##,##0.00)") & "</font>"
                     dt1.Rows.Add(dr1)
                 End If
 

@@ -61,7 +61,7 @@ Public Class Transaction
         Dim strSQL As String
         Dim strSQLPay As String
         Dim usr As New SYNClass.ClassWeb
-        Dim SD, MD, AD, FD, LD, PD, VD As Double
+        Dim couponDiscount, memberDiscount, otherPercentDiscount, eachProductDiscount, promotionDiscount, voucherDiscount, staffDiscount As Double
         Label1.Text = ClassWeb.GentCode(Request.QueryString("TransactionID"), Request.QueryString("ComputerID"), oConn)
 
         Dim dr As DataRow
@@ -81,23 +81,23 @@ Public Class Transaction
             tmpDV = ClassWeb.ListDataMember(strSQLPay, oConn)
 
             Label1.Text = ClassWeb.GentCode(Request.QueryString("TransactionID"), Request.QueryString("ComputerID"), oConn)
-            MD = 0
-            VD = 0
-            SD = 0
-            AD = 0
-            FD = 0
-            PD = 0
-            LD = 0
+            memberDiscount = 0
+            staffDiscount = 0
+            couponDiscount = 0
+            otherPercentDiscount = 0
+            eachProductDiscount = 0
+            voucherDiscount = 0
+            promotionDiscount = 0
             For RowCnt = 0 To dtgetData.Rows.Count - 1
                 totalsale += dtgetData.Rows(RowCnt)("SalePrice")
                 ttprice += dtgetData.Rows(RowCnt)("TotalRetailPrice")
-                MD += CDbl(dtgetData.Rows(RowCnt)("MemberDiscount"))
-                VD += CDbl(dtgetData.Rows(RowCnt)("StaffDiscount"))
-                SD += CDbl(dtgetData.Rows(RowCnt)("CouponDiscount"))
-                AD += CDbl(dtgetData.Rows(RowCnt)("OtherPercentDiscount"))
-                FD += CDbl(dtgetData.Rows(RowCnt)("EachProductOtherDiscount"))
-                PD += CDbl(dtgetData.Rows(RowCnt)("VoucherDiscount"))
-                LD += CDbl(dtgetData.Rows(RowCnt)("PricePromotionDiscount"))
+                memberDiscount += CDbl(dtgetData.Rows(RowCnt)("MemberDiscount"))
+                staffDiscount += CDbl(dtgetData.Rows(RowCnt)("StaffDiscount"))
+                couponDiscount += CDbl(dtgetData.Rows(RowCnt)("CouponDiscount"))
+                otherPercentDiscount += CDbl(dtgetData.Rows(RowCnt)("OtherPercentDiscount"))
+                eachProductDiscount += CDbl(dtgetData.Rows(RowCnt)("EachProductOtherDiscount"))
+                voucherDiscount += CDbl(dtgetData.Rows(RowCnt)("VoucherDiscount"))
+                promotionDiscount += CDbl(dtgetData.Rows(RowCnt)("PricePromotionDiscount"))
                 totalamount += CInt(dtgetData.Rows(RowCnt)("Amount"))
 
             Next
@@ -117,49 +117,49 @@ Public Class Transaction
 
             Next
 
-            If MD <> 0 Or SD <> 0 Or VD <> 0 Or FD <> 0 Or PD <> 0 Or LD <> 0 Or AD <> 0 Then
+            If memberDiscount <> 0 Or couponDiscount <> 0 Or staffDiscount <> 0 Or eachProductDiscount <> 0 Or voucherDiscount <> 0 Or promotionDiscount <> 0 Or otherPercentDiscount <> 0 Then
 
-                If MD <> 0 Then
+                If memberDiscount <> 0 Then
                     dr = dtgetData.NewRow
                     dr("ProductName") = "MemberDiscount"
-                    dr("SalePrice") = Format(MD, "##,##0.00")
+                    dr("SalePrice") = Format(memberDiscount, "##,##0.00")
                     dtgetData.Rows.Add(dr)
                 End If
-                If VD <> 0 Then
+                If staffDiscount <> 0 Then
                     dr = dtgetData.NewRow
                     dr("ProductName") = "StaffDiscount"
-                    dr("SalePrice") = Format(VD, "##,##0.00")
+                    dr("SalePrice") = Format(staffDiscount, "##,##0.00")
                     dtgetData.Rows.Add(dr)
                 End If
-                If SD <> 0 Then
+                If couponDiscount <> 0 Then
                     dr = dtgetData.NewRow
                     dr("ProductName") = "CouponDiscount"
-                    dr("SalePrice") = Format(SD, "##,##0.00")
+                    dr("SalePrice") = Format(couponDiscount, "##,##0.00")
                     dtgetData.Rows.Add(dr)
                 End If
-                If AD <> 0 Then
+                If otherPercentDiscount <> 0 Then
                     dr = dtgetData.NewRow
                     dr("ProductName") = "OtherPercentDiscount"
-                    dr("SalePrice") = Format(AD, "##,##0.00")
+                    dr("SalePrice") = Format(otherPercentDiscount, "##,##0.00")
                     dtgetData.Rows.Add(dr)
                 End If
-                If FD <> 0 Then
+                If eachProductDiscount <> 0 Then
                     dr = dtgetData.NewRow
                     dr("ProductName") = "EachProductOtherDiscount"
-                    dr("SalePrice") = Format(FD, "##,##0.00")
+                    dr("SalePrice") = Format(eachProductDiscount, "##,##0.00")
                     dtgetData.Rows.Add(dr)
 
                 End If
-                If PD <> 0 Then
+                If voucherDiscount <> 0 Then
                     dr = dtgetData.NewRow
                     dr("ProductName") = "VoucherDiscount"
-                    dr("SalePrice") = Format(PD, "##,##0.00")
+                    dr("SalePrice") = Format(voucherDiscount, "##,##0.00")
                     dtgetData.Rows.Add(dr)
                 End If
-                If LD <> 0 Then
+                If promotionDiscount <> 0 Then
                     dr = dtgetData.NewRow
                     dr("ProductName") = "PricePromotionDiscount"
-                    dr("SalePrice") = Format(LD, "##,##0.00")
+                    dr("SalePrice") = Format(promotionDiscount, "##,##0.00")
                     dtgetData.Rows.Add(dr)
                 End If
 

@@ -256,7 +256,7 @@ Public Class Void
 
         Dim resultTable As New DataTable
         Dim resultRow As DataRow
-        Dim member_CountDisCountPrice, member_CountSalePrice, member_CountTotalPrice, member_CountAmount As Double
+        Dim sumDiscountPrice, sumSalePrice, sumTotalPrice, sumAmount As Double
         Dim main_Group, main_Dept As String
 
         resultTable.Columns.Add(New DataColumn("ProductName", Type.GetType("System.String")))
@@ -352,26 +352,26 @@ Public Class Void
                                             Else
                                                 resultRow("Amount") = dt.Rows(k).Item("Amount")
 
-                                                member_CountAmount += dt.Rows(k).Item("Amount")
+                                                sumAmount += dt.Rows(k).Item("Amount")
                                             End If
                                             If IsDBNull(dt.Rows(k).Item("TotalPrice")) Then
                                                 resultRow("TotalPrice") = "0.00"
                                             Else
                                                 resultRow("TotalPrice") = dt.Rows(k).Item("TotalPrice")
 
-                                                member_CountTotalPrice += dt.Rows(k).Item("TotalPrice")
+                                                sumTotalPrice += dt.Rows(k).Item("TotalPrice")
                                             End If
                                             If IsDBNull(dt.Rows(k).Item("DisCountPrice")) Then
                                                 resultRow("DisCountPrice") = "0.00"
                                             Else
                                                 resultRow("DisCountPrice") = dt.Rows(k).Item("DisCountPrice")
-                                                member_CountDisCountPrice += dt.Rows(k).Item("DisCountPrice")
+                                                sumDiscountPrice += dt.Rows(k).Item("DisCountPrice")
                                             End If
                                             If IsDBNull(dt.Rows(k).Item("SalePrice")) Then
                                                 resultRow("SalePrice") = "0.00"
                                             Else
                                                 resultRow("SalePrice") = dt.Rows(k).Item("SalePrice")
-                                                member_CountSalePrice += dt.Rows(k).Item("SalePrice")
+                                                sumSalePrice += dt.Rows(k).Item("SalePrice")
                                             End If
                                             resultTable.Rows.Add(resultRow)
 
@@ -381,15 +381,15 @@ Public Class Void
 
                                     resultRow = resultTable.NewRow()
                                     resultRow("ProductName") = textTable.Rows(23).Item("TextParamValue")
-                                    resultRow("Amount") = Format(member_CountAmount, "##,##0")
-                                    resultRow("TotalPrice") = Format(member_CountTotalPrice, "##,##0.00")
-                                    resultRow("DisCountPrice") = Format(member_CountDisCountPrice, "##,##0.00")
-                                    resultRow("SalePrice") = Format(member_CountSalePrice, "##,##0.00")
+                                    resultRow("Amount") = Format(sumAmount, "##,##0")
+                                    resultRow("TotalPrice") = Format(sumTotalPrice, "##,##0.00")
+                                    resultRow("DisCountPrice") = Format(sumDiscountPrice, "##,##0.00")
+                                    resultRow("SalePrice") = Format(sumSalePrice, "##,##0.00")
                                     resultTable.Rows.Add(resultRow)
-                                    member_CountSalePrice = 0
-                                    member_CountDisCountPrice = 0
-                                    member_CountTotalPrice = 0
-                                    member_CountAmount = 0
+                                    sumSalePrice = 0
+                                    sumDiscountPrice = 0
+                                    sumTotalPrice = 0
+                                    sumAmount = 0
 
                                 End If
 
@@ -496,7 +496,7 @@ Public Class Void
 
         Dim resultTable As New DataTable
         Dim resultRow As DataRow
-        Dim member_CountDisCountPrice, member_CountSalePrice, member_CountTotalPrice, member_CountAmount As Double
+        Dim sumDiscountPrice, sumSalePrice, sumTotalPrice, sumAmount As Double
         Dim main_Group, main_Dept As String
 
         resultTable.Columns.Add(New DataColumn("ProductName", Type.GetType("System.String")))
@@ -585,25 +585,25 @@ Public Class Void
                                         resultRow("Amount") = "0.00"
                                     Else
                                         resultRow("Amount") = dt.Rows(j).Item("Amount")
-                                        member_CountAmount += dt.Rows(j).Item("Amount")
+                                        sumAmount += dt.Rows(j).Item("Amount")
                                     End If
                                     If IsDBNull(dt.Rows(j).Item("TotalPrice")) Then
                                         resultRow("TotalPrice") = "0.00"
                                     Else
                                         resultRow("TotalPrice") = dt.Rows(j).Item("TotalPrice")
-                                        member_CountTotalPrice += dt.Rows(j).Item("TotalPrice")
+                                        sumTotalPrice += dt.Rows(j).Item("TotalPrice")
                                     End If
                                     If IsDBNull(dt.Rows(j).Item("DisCountPrice")) Then
                                         resultRow("DisCountPrice") = "0.00"
                                     Else
                                         resultRow("DisCountPrice") = dt.Rows(j).Item("DisCountPrice")
-                                        member_CountDisCountPrice += dt.Rows(j).Item("DisCountPrice")
+                                        sumDiscountPrice += dt.Rows(j).Item("DisCountPrice")
                                     End If
                                     If IsDBNull(dt.Rows(j).Item("SalePrice")) Then
                                         resultRow("SalePrice") = "0.00"
                                     Else
                                         resultRow("SalePrice") = dt.Rows(j).Item("SalePrice")
-                                        member_CountSalePrice += dt.Rows(j).Item("SalePrice")
+                                        sumSalePrice += dt.Rows(j).Item("SalePrice")
                                     End If
                                     resultTable.Rows.Add(resultRow)
 
@@ -611,15 +611,15 @@ Public Class Void
                             Next
                             resultRow = resultTable.NewRow()
                             resultRow("ProductName") = textTable.Rows(23).Item("TextParamValue")
-                            resultRow("Amount") = Format(member_CountAmount, "##,##0")
-                            resultRow("TotalPrice") = Format(member_CountTotalPrice, "##,##0.00")
-                            resultRow("DisCountPrice") = Format(member_CountDisCountPrice, "##,##0.00")
-                            resultRow("SalePrice") = Format(member_CountSalePrice, "##,##0.00")
+                            resultRow("Amount") = Format(sumAmount, "##,##0")
+                            resultRow("TotalPrice") = Format(sumTotalPrice, "##,##0.00")
+                            resultRow("DisCountPrice") = Format(sumDiscountPrice, "##,##0.00")
+                            resultRow("SalePrice") = Format(sumSalePrice, "##,##0.00")
                             resultTable.Rows.Add(resultRow)
-                            member_CountSalePrice = 0
-                            member_CountDisCountPrice = 0
-                            member_CountTotalPrice = 0
-                            member_CountAmount = 0
+                            sumSalePrice = 0
+                            sumDiscountPrice = 0
+                            sumTotalPrice = 0
+                            sumAmount = 0
                         End If
                     End If
                 Next
@@ -718,7 +718,7 @@ Public Class Void
 
         Dim resultTable As New DataTable
         Dim resultRow As DataRow
-        Dim member_CountDisCountPrice, member_CountSalePrice, member_CountTotalPrice, member_CountAmount As Double
+        Dim sumDiscountPrice, sumSalePrice, sumTotalPrice, sumAmount As Double
         Dim main_Group, main_Dept As String
 
         resultTable.Columns.Add(New DataColumn("ProductName", Type.GetType("System.String")))
@@ -799,25 +799,25 @@ Public Class Void
                                 resultRow("Amount") = "0.00"
                             Else
                                 resultRow("Amount") = dt.Rows(i).Item("Amount")
-                                member_CountAmount += dt.Rows(i).Item("Amount")
+                                sumAmount += dt.Rows(i).Item("Amount")
                             End If
                             If IsDBNull(dt.Rows(i).Item("TotalPrice")) Then
                                 resultRow("TotalPrice") = "0.00"
                             Else
                                 resultRow("TotalPrice") = dt.Rows(i).Item("TotalPrice")
-                                member_CountTotalPrice += dt.Rows(i).Item("TotalPrice")
+                                sumTotalPrice += dt.Rows(i).Item("TotalPrice")
                             End If
                             If IsDBNull(dt.Rows(i).Item("DisCountPrice")) Then
                                 resultRow("DisCountPrice") = "0.00"
                             Else
                                 resultRow("DisCountPrice") = dt.Rows(i).Item("DisCountPrice")
-                                member_CountDisCountPrice += dt.Rows(i).Item("DisCountPrice")
+                                sumDiscountPrice += dt.Rows(i).Item("DisCountPrice")
                             End If
                             If IsDBNull(dt.Rows(i).Item("SalePrice")) Then
                                 resultRow("SalePrice") = "0.00"
                             Else
                                 resultRow("SalePrice") = dt.Rows(i).Item("SalePrice")
-                                member_CountSalePrice += dt.Rows(i).Item("SalePrice")
+                                sumSalePrice += dt.Rows(i).Item("SalePrice")
                             End If
                             resultTable.Rows.Add(resultRow)
                         End If
@@ -831,25 +831,25 @@ Public Class Void
                             resultRow("Amount") = "0.00"
                         Else
                             resultRow("Amount") = dt1.Rows(0).Item("Amount")
-                            member_CountAmount += dt1.Rows(0).Item("Amount")
+                            sumAmount += dt1.Rows(0).Item("Amount")
                         End If
                         If IsDBNull(dt1.Rows(0).Item("TotalPrice")) Then
                             resultRow("TotalPrice") = "0.00"
                         Else
                             resultRow("TotalPrice") = dt1.Rows(0).Item("TotalPrice")
-                            member_CountTotalPrice += dt1.Rows(0).Item("TotalPrice")
+                            sumTotalPrice += dt1.Rows(0).Item("TotalPrice")
                         End If
                         If IsDBNull(dt1.Rows(0).Item("DisCountPrice")) Then
                             resultRow("DisCountPrice") = "0.00"
                         Else
                             resultRow("DisCountPrice") = dt1.Rows(0).Item("DisCountPrice")
-                            member_CountDisCountPrice += dt1.Rows(0).Item("DisCountPrice")
+                            sumDiscountPrice += dt1.Rows(0).Item("DisCountPrice")
                         End If
                         If IsDBNull(dt1.Rows(0).Item("SalePrice")) Then
                             resultRow("SalePrice") = "0.00"
                         Else
                             resultRow("SalePrice") = dt1.Rows(0).Item("SalePrice")
-                            member_CountSalePrice += dt1.Rows(0).Item("SalePrice")
+                            sumSalePrice += dt1.Rows(0).Item("SalePrice")
                         End If
                         resultTable.Rows.Add(resultRow)
                     Else
@@ -859,40 +859,40 @@ Public Class Void
                             resultRow("Amount") = "0.00"
                         Else
                             resultRow("Amount") = dt1.Rows(dt1.Rows.Count - 1).Item("Amount")
-                            member_CountAmount += dt1.Rows(dt1.Rows.Count - 1).Item("Amount")
+                            sumAmount += dt1.Rows(dt1.Rows.Count - 1).Item("Amount")
                         End If
                         If IsDBNull(dt1.Rows(dt1.Rows.Count - 1).Item("TotalPrice")) Then
                             resultRow("TotalPrice") = "0.00"
                         Else
                             resultRow("TotalPrice") = dt1.Rows(dt1.Rows.Count - 1).Item("TotalPrice")
-                            member_CountTotalPrice += dt1.Rows(dt1.Rows.Count - 1).Item("TotalPrice")
+                            sumTotalPrice += dt1.Rows(dt1.Rows.Count - 1).Item("TotalPrice")
                         End If
                         If IsDBNull(dt1.Rows(dt1.Rows.Count - 1).Item("DisCountPrice")) Then
                             resultRow("DisCountPrice") = "0.00"
                         Else
                             resultRow("DisCountPrice") = dt1.Rows(dt1.Rows.Count - 1).Item("DisCountPrice")
-                            member_CountDisCountPrice += dt1.Rows(dt1.Rows.Count - 1).Item("DisCountPrice")
+                            sumDiscountPrice += dt1.Rows(dt1.Rows.Count - 1).Item("DisCountPrice")
                         End If
                         If IsDBNull(dt1.Rows(dt1.Rows.Count - 1).Item("SalePrice")) Then
                             resultRow("SalePrice") = "0.00"
                         Else
                             resultRow("SalePrice") = dt1.Rows(dt1.Rows.Count - 1).Item("SalePrice")
-                            member_CountSalePrice += dt1.Rows(dt1.Rows.Count - 1).Item("SalePrice")
+                            sumSalePrice += dt1.Rows(dt1.Rows.Count - 1).Item("SalePrice")
                         End If
                         resultTable.Rows.Add(resultRow)
                     End If
                 End If
                 resultRow = resultTable.NewRow()
                 resultRow("ProductName") = textTable.Rows(23).Item("TextParamValue")
-                resultRow("Amount") = Format(member_CountAmount, "##,##0")
-                resultRow("TotalPrice") = Format(member_CountTotalPrice, "##,##0.00")
-                resultRow("DisCountPrice") = Format(member_CountDisCountPrice, "##,##0.00")
-                resultRow("SalePrice") = Format(member_CountSalePrice, "##,##0.00")
+                resultRow("Amount") = Format(sumAmount, "##,##0")
+                resultRow("TotalPrice") = Format(sumTotalPrice, "##,##0.00")
+                resultRow("DisCountPrice") = Format(sumDiscountPrice, "##,##0.00")
+                resultRow("SalePrice") = Format(sumSalePrice, "##,##0.00")
                 resultTable.Rows.Add(resultRow)
-                member_CountSalePrice = 0
-                member_CountDisCountPrice = 0
-                member_CountTotalPrice = 0
-                member_CountAmount = 0
+                sumSalePrice = 0
+                sumDiscountPrice = 0
+                sumTotalPrice = 0
+                sumAmount = 0
                 resultRow = resultTable.NewRow()
                 resultRow("ProductName") = ""
                 resultTable.Rows.Add(resultRow)

@@ -68,25 +68,25 @@ Public Class BankDetail
         sDateStart = Session.Item("txtSelectStart")
         sDateEnd = Session.Item("txtSelectEnd")
 
-        Dim sWhere As String = "Select DISTINCT pd.PayDetailID,pd.TransactionID,pd.ComputerID,bn.BankName,FORMAT(pd.Amount,2)as Amount From PayDetail pd,BankName bn,CreditCardType cct,OrderTransaction ot Where (pd.PayTypeID = 2 And ot.TransactionStatusID = 2) and cct.CreditCardType = '" & EscapeSql(pCardType) & "' and bn.BankName = '" & EscapeSql(pBankName) & "'"
-        Dim sGroup As String = " and pd.TransactionID = ot.TransactionID  and pd.ComputerID = ot.ComputerID and pd.CreditCardType = cct.CCTypeID and pd.BankName = bn.BankNameID"
-        ' Exactly one of these four branches runs, and each appends sGroup, which holds the join
+        Dim sSQL As String = "Select DISTINCT pd.PayDetailID,pd.TransactionID,pd.ComputerID,bn.BankName,FORMAT(pd.Amount,2)as Amount From PayDetail pd,BankName bn,CreditCardType cct,OrderTransaction ot Where (pd.PayTypeID = 2 And ot.TransactionStatusID = 2) and cct.CreditCardType = '" & EscapeSql(pCardType) & "' and bn.BankName = '" & EscapeSql(pBankName) & "'"
+        Dim sJoin As String = " and pd.TransactionID = ot.TransactionID  and pd.ComputerID = ot.ComputerID and pd.CreditCardType = cct.CCTypeID and pd.BankName = bn.BankNameID"
+        ' Exactly one of these four branches runs, and each appends sJoin, which holds the join
         ' conditions; without it the four tables would be cross-joined.
         If sDateStart = "" And sDateEnd = "" Then
-            sWhere = sWhere & sGroup
+            sSQL = sSQL & sJoin
         End If
         If sDateStart = "" And sDateEnd <> "" Then
-            sWhere = sWhere & "and ot.saledate <=" & FormatDate(sDateEnd) & sGroup
+            sSQL = sSQL & "and ot.saledate <=" & FormatDate(sDateEnd) & sJoin
         End If
         If sDateStart <> "" And sDateEnd = "" Then
-            sWhere = sWhere & "and ot.saledate >=" & FormatDate(sDateStart) & sGroup
+            sSQL = sSQL & "and ot.saledate >=" & FormatDate(sDateStart) & sJoin
         End If
         If sDateStart <> "" And sDateEnd <> "" Then
-            sWhere = sWhere & "and ot.saledate >=" & FormatDate(sDateStart) & "and ot.saledate <=" & FormatDate(sDateEnd) & sGroup
+            sSQL = sSQL & "and ot.saledate >=" & FormatDate(sDateStart) & "and ot.saledate <=" & FormatDate(sDateEnd) & sJoin
         End If
 
         Try
-            oRsItem = ListDataMember(sWhere, oConn)
+            oRsItem = ListDataMember(sSQL, oConn)
             ' An empty result returns here, before the labels are filled.
             If oRsItem.Rows.Count = 0 Then
                 DisplayAlert("Data No Found!")
