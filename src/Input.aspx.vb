@@ -67,8 +67,8 @@ Public Class input
 
     Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) _
      Handles MyBase.Init
-        'CODEGEN: į§Į× Востип HIS čįǌ§Õ¹ ASP.NET Web Form Designer
-        '«įĒęųīØōįĒųÓ·Ő¹Õ£
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
         InitializeComponent()
     End Sub
     Public Sub DisplayAlert(ByVal message As String)
