@@ -180,7 +180,7 @@ Public Class CardDetail2
             Next
 
             ' The count is taken before the balance row is added, so it covers history rows only.
-            RcdCount = dt.Rows.Count.ToString
+            RcdCount = dt.Rows.Count
             ' The index is reset only on first load. On postbacks, the index set by pageDataGrid
             ' is kept.
             If Not Page.IsPostBack Then
@@ -205,7 +205,7 @@ Public Class CardDetail2
             DataGrid1.DataSource = dtNew
             DataGrid1.DataBind()
         Catch eSQL As Exception
-            DisplayAlert(eSQL.Message.ToString)
+            DisplayAlert(eSQL.Message)
         End Try
     End Sub
 

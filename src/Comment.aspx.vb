@@ -101,7 +101,7 @@ Public Class Comment
             DataGrid1.DataBind()
 
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
 
         End Try
 
@@ -150,7 +150,7 @@ Public Class Comment
             DisplayAlert(textTable.Rows(18).Item("TextParamValue"))
 
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
             ' A committed transaction has no connection left and nothing to roll back.
             If oTrans.Connection IsNot Nothing Then oTrans.Rollback()
         Finally

@@ -91,7 +91,7 @@ Public Class CreditCard
             Next
             oConn.Close()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
 
         Finally
             oConn.Close()
@@ -185,7 +185,7 @@ Public Class CreditCard
         Dim nr As DataRow
         ' SelectedValue must be numeric for CDbl. When value 999 is selected, nothing is queried
         ' and no alert is shown.
-        If CDbl(DropDownList4.SelectedValue.ToString) = 999 Then
+        If CDbl(DropDownList4.SelectedValue) = 999 Then
             Exit Sub
         End If
         Try
@@ -219,7 +219,7 @@ Public Class CreditCard
             pDataGrid.DataBind()
             oConn.Close()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
             Exit Sub
         End Try
     End Sub
@@ -281,7 +281,7 @@ Public Class CreditCard
         Session("txtSelectEnd") = txtSelectEnd.Text
         ' The summary view is used only when the second bank list is enabled and set to something
         ' other than the row 5 text. In every other case the detail view is used.
-        If DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.Enabled = True Then
+        If DropDownList2.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.Enabled = True Then
             Panel6.Visible = True
             Panel5.Visible = False
             ' The first call only tests for "xxx", and the query is then built again. Every alert
@@ -318,13 +318,13 @@ Public Class CreditCard
                "cct.CreditCardType,bn.bankname,FORMAT(pd.Amount,2) as Amount, " & _
                "  pd.PayDetailID, pd.TransactionID, pd.ComputerID  " & _
                "from PayDetail pd,BankName bn,CreditCardType cct,OrderTransaction ot  " & _
-               "where(pd.PaytypeID = 2 And ot.TransactionStatusID = 2) And ot.ShopID = " & DropDownList4.SelectedValue.ToString
+               "where(pd.PaytypeID = 2 And ot.TransactionStatusID = 2) And ot.ShopID = " & DropDownList4.SelectedValue
 
         ' sBindJoin must always be appended last, because it ends with Order By. Filter clauses
         ' placed after it would break the SQL.
         Dim sBindJoin, sqlBank, sqlCCType As String
-        sqlCCType = " and cct.CreditCardType='" & SqlText(DropDownList3.SelectedItem.Text.ToString) & "'"
-        sqlBank = " and bn.bankname = '" & SqlText(DropDownList1.SelectedItem.Text.ToString) & "'"
+        sqlCCType = " and cct.CreditCardType='" & SqlText(DropDownList3.SelectedItem.Text) & "'"
+        sqlBank = " and bn.bankname = '" & SqlText(DropDownList1.SelectedItem.Text) & "'"
         ' Each condition here ties one table into the comma join. Dropping one multiplies the rows
         ' and inflates the amounts.
         sBindJoin = " and pd.CreditCardType = cct.CCTypeID" & _
@@ -335,29 +335,29 @@ Public Class CreditCard
         If txtSelectStart.Text = "" And txtSelectEnd.Text = "" Then
             ' With no dates given, the request is refused only when both the card type and the
             ' bank show the row 5 text.
-            If DropDownList3.SelectedItem.Text.ToString = textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text.ToString = textTable.Rows(5).Item("TextParamValue") And DropDownList3.SelectedItem.Text.ToString = textTable.Rows(5).Item("TextParamValue") Then
+            If DropDownList3.SelectedItem.Text = textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text = textTable.Rows(5).Item("TextParamValue") And DropDownList3.SelectedItem.Text = textTable.Rows(5).Item("TextParamValue") Then
                 DisplayAlert(textTable.Rows(17).Item("TextParamValue"))
                 Return "xxx"
             End If
             ' A card type filter is added only when the text is neither row 5 nor row 16. A bank
             ' filter is added only when the bank text is neither row 5 nor row 16. Either
             ' placeholder means no filter.
-            If DropDownList3.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") Then
-                If DropDownList3.SelectedItem.Text.ToString = textTable.Rows(16).Item("TextParamValue") Then
-                    If DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+            If DropDownList3.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") Then
+                If DropDownList3.SelectedItem.Text = textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList1.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & sqlBank & sBindJoin
                     Else
                         Return mSQL & sBindJoin
                     End If
                 Else
-                    If DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList1.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & sqlBank & sqlCCType & sBindJoin
                     Else
                         Return mSQL & sqlCCType & sBindJoin
                     End If
                 End If
             Else
-                If DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                If DropDownList1.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                     Return mSQL & sqlBank & sBindJoin
                 Else
                     Return mSQL & sBindJoin
@@ -376,22 +376,22 @@ Public Class CreditCard
             ' Both bounds are inclusive.
             DateSelectStart = " and ot.saledate >=" & FormatDate(CDate(txtSelectStart.Text))
             DateSelectEnd = " and ot.saledate <=" & FormatDate(CDate(txtSelectEnd.Text))
-            If DropDownList3.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") Then
-                If DropDownList3.SelectedItem.Text.ToString = textTable.Rows(16).Item("TextParamValue") Then
-                    If DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+            If DropDownList3.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") Then
+                If DropDownList3.SelectedItem.Text = textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList1.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & sqlBank & DateSelectStart & DateSelectEnd & sBindJoin
                     Else
                         Return mSQL & DateSelectStart & DateSelectEnd & sBindJoin
                     End If
                 Else
-                    If DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList1.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & DateSelectStart & DateSelectEnd & sqlBank & sqlCCType & sBindJoin
                     Else
                         Return mSQL & DateSelectStart & DateSelectEnd & sqlCCType & sBindJoin
                     End If
                 End If
             Else
-                If DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                If DropDownList1.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                     Return mSQL & DateSelectStart & DateSelectEnd & sqlBank & sBindJoin
                 Else
                     Return mSQL & DateSelectStart & DateSelectEnd & sBindJoin
@@ -406,22 +406,22 @@ Public Class CreditCard
                 Return "xxx"
             End If
             DateSelectStart = " and ot.saledate >=" & FormatDate(CDate(txtSelectStart.Text))
-            If DropDownList3.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") Then
-                If DropDownList3.SelectedItem.Text.ToString = textTable.Rows(16).Item("TextParamValue") Then
-                    If DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+            If DropDownList3.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") Then
+                If DropDownList3.SelectedItem.Text = textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList1.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & DateSelectStart & sqlBank & sBindJoin
                     Else
                         Return mSQL & DateSelectStart & sBindJoin
                     End If
                 Else
-                    If DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList1.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & DateSelectStart & sqlBank & sqlCCType & sBindJoin
                     Else
                         Return mSQL & DateSelectStart & sqlCCType & sBindJoin
                     End If
                 End If
             Else
-                If DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                If DropDownList1.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                     Return mSQL & DateSelectStart & sqlBank & sBindJoin
                 Else
                     Return mSQL & DateSelectStart & sBindJoin
@@ -435,22 +435,22 @@ Public Class CreditCard
                 Return "xxx"
             End If
             DateSelectEnd = " and ot.saledate <=" & FormatDate(CDate(txtSelectEnd.Text))
-            If DropDownList3.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") Then
-                If DropDownList3.SelectedItem.Text.ToString = textTable.Rows(16).Item("TextParamValue") Then
-                    If DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+            If DropDownList3.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") Then
+                If DropDownList3.SelectedItem.Text = textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList1.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & DateSelectEnd & sqlBank & sBindJoin
                     Else
                         Return mSQL & DateSelectEnd & sBindJoin
                     End If
                 Else
-                    If DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList1.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & DateSelectEnd & sqlBank & sqlCCType & sBindJoin
                     Else
                         Return mSQL & DateSelectEnd & sqlCCType & sBindJoin
                     End If
                 End If
             Else
-                If DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                If DropDownList1.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                     Return mSQL & DateSelectEnd & sqlBank & sBindJoin
                 Else
                     Return mSQL & DateSelectEnd & sBindJoin
@@ -458,22 +458,22 @@ Public Class CreditCard
             End If
 
         Else
-            If DropDownList3.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") Then
-                If DropDownList3.SelectedItem.Text.ToString = textTable.Rows(16).Item("TextParamValue") Then
-                    If DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+            If DropDownList3.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") Then
+                If DropDownList3.SelectedItem.Text = textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList1.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & DateSelectEnd & sqlBank & sBindJoin
                     Else
                         Return mSQL & DateSelectEnd & sBindJoin
                     End If
                 Else
-                    If DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList1.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & DateSelectEnd & sqlBank & sqlCCType & sBindJoin
                     Else
                         Return mSQL & DateSelectEnd & sqlCCType & sBindJoin
                     End If
                 End If
             Else
-                If DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                If DropDownList1.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                     Return mSQL & DateSelectEnd & sqlBank & sBindJoin
                 Else
                     Return mSQL & DateSelectEnd & sBindJoin
@@ -494,11 +494,11 @@ Public Class CreditCard
         Dim mSQL As String
         mSQL = "Select cct.CreditCardType,bn.bankname,FORMAT(SUM(pd.Amount),2) as Amount " & _
                " from PayDetail pd,BankName bn,CreditCardType cct,OrderTransaction ot " & _
-               " where(pd.PaytypeID = 2 And ot.TransactionStatusID = 2) And ot.ShopID = " & DropDownList4.SelectedValue.ToString
+               " where(pd.PaytypeID = 2 And ot.TransactionStatusID = 2) And ot.ShopID = " & DropDownList4.SelectedValue
 
         Dim sBindJoin, sqlBank1, sqlCCType As String
-        sqlCCType = " and cct.CreditCardType='" & SqlText(DropDownList3.SelectedItem.Text.ToString) & "'"
-        sqlBank1 = " and bn.bankname = '" & SqlText(DropDownList2.SelectedItem.Text.ToString) & "'"
+        sqlCCType = " and cct.CreditCardType='" & SqlText(DropDownList3.SelectedItem.Text) & "'"
+        sqlBank1 = " and bn.bankname = '" & SqlText(DropDownList2.SelectedItem.Text) & "'"
         ' As in ChkData, this part must come last, since it carries the Group By and Order By
         ' clauses. Each listed column must stay in Group By to match the non-summed columns.
         sBindJoin = " and  pd.CreditCardType = cct.CCTypeID" & _
@@ -510,28 +510,28 @@ Public Class CreditCard
         If txtSelectStart.Text = "" And txtSelectEnd.Text = "" Then
             ' With no dates given, the request is refused only when the card type and both bank
             ' lists show the row 5 text.
-            If DropDownList3.SelectedItem.Text.ToString = textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text.ToString = textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text.ToString = textTable.Rows(5).Item("TextParamValue") Then
+            If DropDownList3.SelectedItem.Text = textTable.Rows(5).Item("TextParamValue") And DropDownList1.SelectedItem.Text = textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text = textTable.Rows(5).Item("TextParamValue") Then
                 DisplayAlert(textTable.Rows(17).Item("TextParamValue"))
                 Return "xxx"
             End If
             ' The same placeholder rule applies here: row 5 or row 16 on either list adds no
             ' filter for that list.
-            If DropDownList3.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") Then
-                If DropDownList3.SelectedItem.Text.ToString = textTable.Rows(16).Item("TextParamValue") Then
-                    If DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+            If DropDownList3.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") Then
+                If DropDownList3.SelectedItem.Text = textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList2.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & sqlBank1 & sBindJoin
                     Else
                         Return mSQL & sBindJoin
                     End If
                 Else
-                    If DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList2.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & sqlBank1 & sqlCCType & sBindJoin
                     Else
                         Return mSQL & sqlCCType & sBindJoin
                     End If
                 End If
             Else
-                If DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                If DropDownList2.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                     Return mSQL & sqlBank1 & sBindJoin
                 Else
                     Return mSQL & sBindJoin
@@ -548,22 +548,22 @@ Public Class CreditCard
             End If
             DateSelectStart = " and ot.saledate >=" & FormatDate(CDate(txtSelectStart.Text))
             DateSelectEnd = " and ot.saledate <=" & FormatDate(CDate(txtSelectEnd.Text))
-            If DropDownList3.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") Then
-                If DropDownList3.SelectedItem.Text.ToString = textTable.Rows(16).Item("TextParamValue") Then
-                    If DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+            If DropDownList3.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") Then
+                If DropDownList3.SelectedItem.Text = textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList2.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & sqlBank1 & DateSelectStart & DateSelectEnd & sBindJoin
                     Else
                         Return mSQL & DateSelectStart & DateSelectEnd & sBindJoin
                     End If
                 Else
-                    If DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList2.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & DateSelectStart & DateSelectEnd & sqlBank1 & sqlCCType & sBindJoin
                     Else
                         Return mSQL & DateSelectStart & DateSelectEnd & sqlCCType & sBindJoin
                     End If
                 End If
             Else
-                If DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                If DropDownList2.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                     Return mSQL & DateSelectStart & DateSelectEnd & sqlBank1 & sBindJoin
                 Else
                     Return mSQL & DateSelectStart & DateSelectEnd & sBindJoin
@@ -577,22 +577,22 @@ Public Class CreditCard
                 Return "xxx"
             End If
             DateSelectStart = " and ot.saledate >=" & FormatDate(CDate(txtSelectStart.Text))
-            If DropDownList3.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") Then
-                If DropDownList3.SelectedItem.Text.ToString = textTable.Rows(16).Item("TextParamValue") Then
-                    If DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+            If DropDownList3.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") Then
+                If DropDownList3.SelectedItem.Text = textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList2.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & DateSelectStart & sqlBank1 & sBindJoin
                     Else
                         Return mSQL & DateSelectStart & sBindJoin
                     End If
                 Else
-                    If DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList2.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & DateSelectStart & sqlBank1 & sqlCCType & sBindJoin
                     Else
                         Return mSQL & DateSelectStart & sqlCCType & sBindJoin
                     End If
                 End If
             Else
-                If DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                If DropDownList2.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                     Return mSQL & DateSelectStart & sqlBank1 & sBindJoin
                 Else
                     Return mSQL & DateSelectStart & sBindJoin
@@ -605,22 +605,22 @@ Public Class CreditCard
                 Return "xxx"
             End If
             DateSelectEnd = " and ot.saledate <=" & FormatDate(CDate(txtSelectEnd.Text))
-            If DropDownList3.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") Then
-                If DropDownList3.SelectedItem.Text.ToString = textTable.Rows(16).Item("TextParamValue") Then
-                    If DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+            If DropDownList3.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") Then
+                If DropDownList3.SelectedItem.Text = textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList2.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & DateSelectEnd & sqlBank1 & sBindJoin
                     Else
                         Return mSQL & DateSelectEnd & sBindJoin
                     End If
                 Else
-                    If DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList2.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & DateSelectEnd & sqlBank1 & sqlCCType & sBindJoin
                     Else
                         Return mSQL & DateSelectEnd & sqlCCType & sBindJoin
                     End If
                 End If
             Else
-                If DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                If DropDownList2.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                     Return mSQL & DateSelectEnd & sqlBank1 & sBindJoin
                 Else
                     Return mSQL & DateSelectEnd & sBindJoin
@@ -628,22 +628,22 @@ Public Class CreditCard
             End If
 
         Else
-            If DropDownList3.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") Then
-                If DropDownList3.SelectedItem.Text.ToString = textTable.Rows(16).Item("TextParamValue") Then
-                    If DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+            If DropDownList3.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") Then
+                If DropDownList3.SelectedItem.Text = textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList2.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & DateSelectEnd & sqlBank1 & sBindJoin
                     Else
                         Return mSQL & DateSelectEnd & sBindJoin
                     End If
                 Else
-                    If DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                    If DropDownList2.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                         Return mSQL & DateSelectEnd & sqlBank1 & sqlCCType & sBindJoin
                     Else
                         Return mSQL & DateSelectEnd & sqlCCType & sBindJoin
                     End If
                 End If
             Else
-                If DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text.ToString <> textTable.Rows(16).Item("TextParamValue") Then
+                If DropDownList2.SelectedItem.Text <> textTable.Rows(5).Item("TextParamValue") And DropDownList2.SelectedItem.Text <> textTable.Rows(16).Item("TextParamValue") Then
                     Return mSQL & DateSelectEnd & sqlBank1 & sBindJoin
                 Else
                     Return mSQL & DateSelectEnd & sBindJoin

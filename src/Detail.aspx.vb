@@ -146,7 +146,7 @@ Public Class Detail
                 DataGrid1.DataBind()
             End If
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally
             oConn.Close()
         End Try

@@ -79,7 +79,7 @@ Public Class DetailVendor
             Label7.Text = dt.Rows(0)("VendorTelephone")
             Label8.Text = dt.Rows(0)("VendorMobile")
         Catch exc As Exception
-            DisplayAlert(exc.Message.ToString)
+            DisplayAlert(exc.Message)
         End Try
         oConn.Close()
     End Sub

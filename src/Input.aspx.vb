@@ -97,7 +97,7 @@ Public Class input
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         oConn = oMyConn.EstablishConnection
-        textTable = getPageText.GetText(CInt(115), CInt(Session("LangID")), oConn)
+        textTable = getPageText.GetText(115, CInt(Session("LangID")), oConn)
         btnSearch.Text = textTable.Rows(0)("TextParamValue")
         btnSave.Text = textTable.Rows(1)("TextParamValue")
         Label1.Text = textTable.Rows(5)("TextParamValue")
@@ -211,7 +211,7 @@ Public Class input
                 DataGrid2.DataBind()
             End If
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally
             oConn.Close()
         End Try
@@ -245,7 +245,7 @@ Public Class input
             ViewState("MemberID") = dt.Rows(0)("MemberID")
             txtCode.Text = dt.Rows(0)("MemberCode")
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally
             oConn.Close()
         End Try
@@ -294,7 +294,7 @@ Public Class input
                 End If
             End If
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally
             oConn.Close()
         End Try
@@ -400,7 +400,7 @@ Public Class input
             DisplayAlert("Insert Complete!")
             Exit Sub
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
             oTrans.Rollback()
         Finally
             oConn.Close()

@@ -204,7 +204,7 @@ Public Class MoneyCoupon
             DataGrid1.DataBind()
             oConn.Close()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally
             oConn.Close()
         End Try

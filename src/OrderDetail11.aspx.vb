@@ -129,7 +129,7 @@ Public Class OrderDetail11
 
             DataGrid1.DataBind()
         Catch eSQL As Exception
-            DisplayAlert(eSQL.Message.ToString)
+            DisplayAlert(eSQL.Message)
         End Try
     End Sub
 

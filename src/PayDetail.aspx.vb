@@ -95,7 +95,7 @@ Public Class PayDetail
             DataGrid1.DataSource = dt2
             DataGrid1.DataBind()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally
             oConn.Close()
         End Try

@@ -112,7 +112,7 @@ Public Class PayType
         ' Restarts at page 0 because the new query may return fewer pages than the page now shown.
         DataGrid1.CurrentPageIndex = 0
         ' SelectedIndex is -1 when no shop is picked, and the shop IN list needs at least one.
-        If CDbl(ListBox1.SelectedIndex.ToString) = -1 Then
+        If ListBox1.SelectedIndex = -1 Then
             DisplayAlert(textTable.Rows(9).Item("TextParamValue"))
         Else
             mBindData()
@@ -196,7 +196,7 @@ Public Class PayType
             DataGrid1.DataBind()
 
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally   'Make sure the connection is closed.
             ' oConn is opened in Page_Load on every request, and it is closed here after the
             ' query.
@@ -244,7 +244,7 @@ Public Class PayType
             DataGrid1.DataBind()
 
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally   'Make sure the connection is closed.
             oConn.Close()
         End Try
@@ -290,7 +290,7 @@ Public Class PayType
             DataGrid1.DataBind()
 
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally   'Make sure the connection is closed.
             oConn.Close()
         End Try
@@ -336,7 +336,7 @@ Public Class PayType
             DataGrid1.DataBind()
 
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally   'Make sure the connection is closed.
             oConn.Close()
         End Try

@@ -83,7 +83,7 @@ Public Class PrePaidFill
                 ListBox1.DataBind()
             End If
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally
             oConn.Close()
         End Try
@@ -214,7 +214,7 @@ Public Class PrePaidFill
         ' This selection check applies only when more than one shop was listed.
         If ViewState("ProductLevelID") Is Nothing Then
             ' SelectedIndex is -1 when no shop is selected.
-            If CDbl(ListBox1.SelectedIndex.ToString()) = -1 Then
+            If ListBox1.SelectedIndex = -1 Then
                 DisplayAlert(textTable.Rows(6).Item("TextParamValue"))
                 Exit Sub
             End If
@@ -296,7 +296,7 @@ Public Class PrePaidFill
                 DataGrid1.DataBind()
             End If
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally
             oConn.Close()
         End Try

@@ -183,7 +183,7 @@ Public Class Prepaid
                 DataGrid1.DataBind()
             End If
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
 
     End Sub

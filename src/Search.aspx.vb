@@ -128,7 +128,7 @@ Public Class Search
                 txtTel.Text = dt.Rows(0).Item("Telephone")
             End If
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally
 
             oConn.Close()
@@ -246,7 +246,7 @@ Public Class Search
                     End If
                 End If
             Catch ex As Exception
-                DisplayAlert(ex.Message.ToString)
+                DisplayAlert(ex.Message)
             Finally
 
                 oConn.Close()
@@ -291,7 +291,7 @@ Public Class Search
                         oTrans.Commit()
                         DisplayAlert(textTable.Rows(18).Item("TextParamValue"))
                     Catch ex As Exception
-                        DisplayAlert(ex.Message.ToString)
+                        DisplayAlert(ex.Message)
                         oTrans.Rollback()
                     Finally
                         oConn.Close()
@@ -332,7 +332,7 @@ Public Class Search
             DataGrid1.DataSource = dt_point
             DataGrid1.DataBind()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally
 
             oConn.Close()
@@ -386,7 +386,7 @@ Public Class Search
             oTrans.Commit()
             DisplayAlert("Update Complete!")
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
             oTrans.Rollback()
         Finally
             oConn.Close()

@@ -114,11 +114,11 @@ Public Class SearchCriteria
                 CloseAll()
                 DropDownList2.Enabled = True
                 DropDownList3.Enabled = True
-                Me.ViewState("myStrSQL") = " && Month(ot.SaleDate)  = " & SqlNumber(DropDownList2.SelectedValue.ToString) & " && YEAR(ot.SaleDate)  = " & SqlNumber(DropDownList3.SelectedValue.ToString)
+                Me.ViewState("myStrSQL") = " && Month(ot.SaleDate)  = " & SqlNumber(DropDownList2.SelectedValue) & " && YEAR(ot.SaleDate)  = " & SqlNumber(DropDownList3.SelectedValue)
             Case 2
                 CloseAll()
                 DropDownList4.Enabled = True
-                Me.ViewState("myStrSQL") = " && YEAR(ot.SaleDate)  = " & SqlNumber(DropDownList4.SelectedValue.ToString)
+                Me.ViewState("myStrSQL") = " && YEAR(ot.SaleDate)  = " & SqlNumber(DropDownList4.SelectedValue)
             Case 3
                 CloseAll()
                 txtStartDate.Enabled = True
@@ -160,7 +160,7 @@ Public Class SearchCriteria
 
 #Region "Select Shop"
     Public Sub SelectShop(ByVal sender As Object, ByVal e As System.EventArgs)
-        Label1.Text = DropDownList1.SelectedValue.ToString
+        Label1.Text = DropDownList1.SelectedValue
         mBindDropDownList2()
         mBindDropDownList3()
         mBindDropDownList4()
@@ -191,7 +191,7 @@ Public Class SearchCriteria
             Next
             oConn.Close()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
 
 
@@ -199,7 +199,7 @@ Public Class SearchCriteria
 
     Public Sub mBindDropDownList2()
         Dim objItem As New ListItem
-        Dim strSQL As String = "Select DISTINCT DATE_FORMAT(SaleDate,'%M')as SaleDate,DATE_FORMAT(SaleDate,'%c')as SaleDate1 From Ordertransaction Where Deleted = 0 And ShopID =" & SqlNumber(DropDownList1.SelectedValue.ToString) & " Order By SaleDate1 DESC;"
+        Dim strSQL As String = "Select DISTINCT DATE_FORMAT(SaleDate,'%M')as SaleDate,DATE_FORMAT(SaleDate,'%c')as SaleDate1 From Ordertransaction Where Deleted = 0 And ShopID =" & SqlNumber(DropDownList1.SelectedValue) & " Order By SaleDate1 DESC;"
 
 
         Try
@@ -220,7 +220,7 @@ Public Class SearchCriteria
             Next
             oConn.Close()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
     End Sub
 
@@ -234,7 +234,7 @@ Public Class SearchCriteria
 
     Public Sub mBindDropDownListYear(ByVal pDropDownList As DropDownList)
         Dim objItem As New ListItem
-        Dim strSQL As String = "Select DISTINCT DATE_FORMAT(SaleDate,'%Y')as SaleDate From Ordertransaction Where Deleted = 0 And ShopID =" & SqlNumber(DropDownList1.SelectedValue.ToString) & " Order By SaleDate DESC;"
+        Dim strSQL As String = "Select DISTINCT DATE_FORMAT(SaleDate,'%Y')as SaleDate From Ordertransaction Where Deleted = 0 And ShopID =" & SqlNumber(DropDownList1.SelectedValue) & " Order By SaleDate DESC;"
 
 
         Try
@@ -255,13 +255,13 @@ Public Class SearchCriteria
             Next
             oConn.Close()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
     End Sub
 
     Public Sub mBindDropDownList5()
         Dim objItem As New ListItem
-        Dim strSQL As String = "Select DISTINCT ProductGroupID,ProductGroupName From ProductGroup  Where not (Deleted = 1) And ProductlevelID =" & SqlNumber(DropDownList1.SelectedValue.ToString) & ";"
+        Dim strSQL As String = "Select DISTINCT ProductGroupID,ProductGroupName From ProductGroup  Where not (Deleted = 1) And ProductlevelID =" & SqlNumber(DropDownList1.SelectedValue) & ";"
         Dim textGetAll As String
 
 
@@ -288,14 +288,14 @@ Public Class SearchCriteria
             Next
             oConn.Close()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
     End Sub
 
     Public Sub mBindDropDownList6()
         Dim objItem As New ListItem
         Dim strSQL As String = "Select DISTINCT ProductDeptID,ProductDeptName From ProductDept pd,ProductGroup pg  Where not (pd.Deleted = 1) And pd.ProductGroupID = pg.ProductGroupID " & _
-                                "  And pg.ProductlevelID =" & SqlNumber(DropDownList1.SelectedValue.ToString) & " And pd.ProductGroupID = " & SqlNumber(DropDownList5.SelectedValue.ToString) & ";"
+                                "  And pg.ProductlevelID =" & SqlNumber(DropDownList1.SelectedValue) & " And pd.ProductGroupID = " & SqlNumber(DropDownList5.SelectedValue) & ";"
 
         Dim textGetAll As String
 
@@ -324,7 +324,7 @@ Public Class SearchCriteria
             Next
             oConn.Close()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
     End Sub
 
@@ -375,7 +375,7 @@ Public Class SearchCriteria
         Dim tempString As String
         Dim mySQL As String = "Select ProductName,SUM(od.Amount)as Amount,SUM(odd.salePrice)as salePrice,SUM(ot.OtherAmountDiscount)as OtherAmountDiscount From OrderDetail od,OrderTransaction ot,Products pd,OrderDiscountDetail odd, ProductDept pt,ProductGroup pg " & _
                               "Where (!(ot.Deleted = 1 || od.Deleted = 1 || pt.Deleted = 1 || pg.Deleted = 1 || pd.Deleted = 1) " & _
-                                "&& ot.ShopID = " & SqlNumber(DropDownList1.SelectedValue.ToString) & _
+                                "&& ot.ShopID = " & SqlNumber(DropDownList1.SelectedValue) & _
                                 " && od.OrderStatusID = 1 && ot.TransactionStatusID = 2)" & _
                                 " && pg.ProductLevelID = ot.ShopID" & _
                                 " && od.ComputerID = ot.ComputerID && od.ComputerID =  odd.ComputerID && odd.ComputerID = ot.ComputerID && od.orderDetailID = odd.orderDetailID && pt.ProductGroupID = pg.ProductGroupID && pd.ProductDeptID = pt.ProductDeptID && od.ProductID = odd.FoodID && od.ProductID = pd.ProductID "
@@ -412,7 +412,7 @@ Public Class SearchCriteria
 
             Next
 
-            If DropDownList5.SelectedValue.ToString = 999 Then
+            If DropDownList5.SelectedValue = 999 Then
                 myTotalAmount -= myTotalAmount1
                 For i = 0 To dt.Rows.Count - 1
                     dt.Rows(i).Item("myPerCent") = Format((dt.Rows(i).Item("salePrice1") * 100) / (myTotalAmount), "##,##0.00")
@@ -429,7 +429,7 @@ Public Class SearchCriteria
             DataGrid1.DataBind()
 
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally
             oConn.Close()
         End Try
@@ -438,16 +438,16 @@ Public Class SearchCriteria
     Public Function ChkDataLast() As String
         Dim myProductdeptID As String
         Dim myProductGroupID As String
-        If DropDownList5.SelectedValue.ToString = 999 Then
+        If DropDownList5.SelectedValue = 999 Then
             myProductGroupID = ""
         Else
-            myProductGroupID = " && pg.ProductGroupID = " & SqlNumber(DropDownList5.SelectedValue.ToString)
+            myProductGroupID = " && pg.ProductGroupID = " & SqlNumber(DropDownList5.SelectedValue)
         End If
 
-        If DropDownList6.SelectedValue.ToString = 999 Then
+        If DropDownList6.SelectedValue = 999 Then
             myProductdeptID = ""
         Else
-            myProductdeptID = " && pt.ProductDeptID =" & SqlNumber(DropDownList6.SelectedValue.ToString)
+            myProductdeptID = " && pt.ProductDeptID =" & SqlNumber(DropDownList6.SelectedValue)
         End If
         Return myProductGroupID & myProductdeptID
     End Function

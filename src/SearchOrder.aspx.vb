@@ -168,7 +168,7 @@ Public Class SearchOrder
                 oConn.Close()
             End If
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
     End Sub
 
@@ -186,7 +186,7 @@ Public Class SearchOrder
         Try
             ' The group ID goes through SqlNumber, so a non-integer value throws before any SQL is
             ' sent.
-            Dim strsql As String = "Select MaterialDeptID,MaterialDeptName From MaterialDept md,MaterialGroup mg Where md.MaterialGroupID =" & SqlNumber(DropDownList1.SelectedValue.ToString) & " And md.MaterialGroupID = mg.MaterialGroupID;"
+            Dim strsql As String = "Select MaterialDeptID,MaterialDeptName From MaterialDept md,MaterialGroup mg Where md.MaterialGroupID =" & SqlNumber(DropDownList1.SelectedValue) & " And md.MaterialGroupID = mg.MaterialGroupID;"
             dt = SYNClass.ClassWeb.ListDataMember(strsql, oConn)
             If dt.Rows.Count = 0 Then
                 DisplayAlert("Data No Found!")
@@ -207,15 +207,15 @@ Public Class SearchOrder
                 oConn.Close()
             End If
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
     End Sub
 
     Public Sub mBindListBox1()
         ' With the "all" department selected, the list box keeps its previous items.
-        If CDbl(DropDownList2.SelectedValue.ToString) = 999 Then Exit Sub
+        If CDbl(DropDownList2.SelectedValue) = 999 Then Exit Sub
 
-        Dim strsql As String = "Select MaterialID,MaterialName From MaterialDept md,Materials mt Where mt.MaterialDeptID = " & SqlNumber(DropDownList2.SelectedValue.ToString) & " And mt.MaterialDeptID = md.MaterialDeptID;"
+        Dim strsql As String = "Select MaterialID,MaterialName From MaterialDept md,Materials mt Where mt.MaterialDeptID = " & SqlNumber(DropDownList2.SelectedValue) & " And mt.MaterialDeptID = md.MaterialDeptID;"
         Try
             dt = SYNClass.ClassWeb.ListDataMember(strsql, oConn)
             If dt.Rows.Count = 0 Then
@@ -228,7 +228,7 @@ Public Class SearchOrder
             ListBox1.DataBind()
             oConn.Close()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
     End Sub
 
@@ -251,20 +251,20 @@ Public Class SearchOrder
         If DropDownList1.SelectedValue = "999" Then
             ChkDropDownList1 = ""
         Else
-            ChkDropDownList1 = " And  md.MaterialGroupID = " & SqlNumber(DropDownList1.SelectedValue.ToString)
+            ChkDropDownList1 = " And  md.MaterialGroupID = " & SqlNumber(DropDownList1.SelectedValue)
         End If
     End Function
 
     Public Function ChkDropDownList2() As String
-        If DropDownList2.SelectedValue.ToString = "999" Then
+        If DropDownList2.SelectedValue = "999" Then
             ChkDropDownList2 = ""
         Else
-            ChkDropDownList2 = " And m.MaterialDeptID = " & SqlNumber(DropDownList2.SelectedValue.ToString)
+            ChkDropDownList2 = " And m.MaterialDeptID = " & SqlNumber(DropDownList2.SelectedValue)
         End If
     End Function
 
     Public Function ChkDataRadioButton1() As String
-        If CDbl(ListBox1.SelectedValue.ToString) = 999 Then
+        If CDbl(ListBox1.SelectedValue) = 999 Then
             ChkDataRadioButton1 = ""
         Else
             ChkDataRadioButton1 = " And m.MaterialID in " & mSelectListBox(ListBox1)
@@ -378,7 +378,7 @@ Public Class SearchOrder
                 DataGrid1.DataBind()
             End If
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
         ' Runs after both success and failure, so the connection is closed whatever the query did.
         oConn.Close()

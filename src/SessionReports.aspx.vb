@@ -80,7 +80,7 @@ Public Class SessionReports
             Next
             oConn.Close()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
     End Sub
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -119,7 +119,7 @@ Public Class SessionReports
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         ' SelectedValue is always a numeric ProductLevelID or "999", which CDbl can convert.
-        If CDbl(DropDownList1.SelectedValue.ToString) = 999 Or txtSelectDate.Text = "" Then
+        If CDbl(DropDownList1.SelectedValue) = 999 Or txtSelectDate.Text = "" Then
             DisplayAlert(textTable.Rows(8)("TextParamValue"))
             Return
         End If
@@ -142,10 +142,10 @@ Public Class SessionReports
         End If
     End Function
     Public Function ChkDropDownList() As String
-        If CDbl(DropDownList1.SelectedValue.ToString) = 999 Then
+        If CDbl(DropDownList1.SelectedValue) = 999 Then
             Return ""
         End If
-        Return " And ot.ShopID = " & DropDownList1.SelectedValue.ToString
+        Return " And ot.ShopID = " & DropDownList1.SelectedValue
     End Function
     Sub mBindData()
         Dim drow As DataRow, strSum As Double, dSumTotalPrice As Double, sCmd As String, strOpt As String
@@ -165,7 +165,7 @@ Public Class SessionReports
         & "DATE_FORMAT(OpenSessionDateTime,'%T')as OpenSessionDateTime," _
         & "DATE_FORMAT(CloseSessionDateTime,'%T')as CloseSessionDateTime,SessionDate,cn.ComputerName,ss.OpenSessionAmount" _
         & " From ComputerAccess ca,Session ss,Staffs st,ProductLevel pl,ComputerName cn " _
-        & " Where ca.ProductLevelID = " & Val(DropDownList1.SelectedValue.ToString) _
+        & " Where ca.ProductLevelID = " & Val(DropDownList1.SelectedValue) _
         & " And ss.ComputerID = ca.ComputerID " & ChkDate() _
         & " And ca.ComputerID = cn.ComputerID And ss.CloseStaffID = st.StaffID And ca.ProductlevelID = pl.ProductlevelID;"
         ' All columns are strings because cells hold preformatted numbers and HTML markup rather
@@ -449,7 +449,7 @@ Public Class SessionReports
             DataGrid1.DataSource = dt1
             DataGrid1.DataBind()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
     End Sub
     ''' <summary>

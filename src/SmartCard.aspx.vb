@@ -14,8 +14,8 @@ Public Class SmartCard
 
 
     Dim oConn As New OdbcConnection
-    Dim oMyConn As New [CDBUtil]
-    Dim getUsr As New [ClassWeb]
+    Dim oMyConn As New CDBUtil
+    Dim getUsr As New ClassWeb
     Dim getPageText As New DefaultText
     Dim textTable As New DataTable
     Dim dt As New DataTable
@@ -240,7 +240,7 @@ Public Class SmartCard
                 DataGrid1.DataBind()
             End If
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
 
         End Try
     End Sub

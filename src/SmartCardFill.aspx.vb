@@ -115,7 +115,7 @@ Public Class SmartCardFill
         ' With one shop stored in ViewState no list selection is needed. Otherwise at least one
         ' shop must be picked.
         If ViewState("ProductLevelID") Is Nothing Then
-            If ListBox1.SelectedIndex.ToString = -1 Then
+            If ListBox1.SelectedIndex = -1 Then
                 DisplayAlert(textTable.Rows(6).Item("TextParamValue"))
                 Exit Sub
             End If
@@ -191,7 +191,7 @@ Public Class SmartCardFill
             DataGrid1.DataSource = datShow
             DataGrid1.DataBind()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
             Exit Sub
         Finally
             ' Each request opens the connection once in Page_Load, and this method or
@@ -225,7 +225,7 @@ Public Class SmartCardFill
             End If
 
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
             Exit Sub
         Finally
             oConn.Close()

@@ -170,7 +170,7 @@ Public Class Transaction
 
 
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
         oConn.Close()
 

@@ -42,7 +42,7 @@ Public Class Transaction2
         If strBGColor <> "" Then
             ' Mid drops the leading character so CInt reads the rest as hex, e.g. "#336699"
             ' becomes "&H336699", which is 3368601.
-            strBGColor = "&H" & Mid(CStr(strBGColor), 2)
+            strBGColor = "&H" & Mid(strBGColor, 2)
             DataGrid1.HeaderStyle.BackColor = FromArgb(CInt(strBGColor))
         End If
         myBindData()
@@ -106,7 +106,7 @@ Public Class Transaction2
             DataGrid1.DataSource = dt
             DataGrid1.DataBind()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
         ' Placed after the Try so the connection is closed even when a query fails.
         oConn.Close()

@@ -121,7 +121,7 @@ Public Class Vendor1
                 DropDownList1.Items.Add(dt.Rows(I)("VendorGroupName"))
             Next
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
         oConn.Close()
     End Sub
@@ -137,16 +137,16 @@ Public Class Vendor1
 
         ' "All" is the first item added by mBindDataGroup. Choosing it drops the group filter, and
         ' the query then has no parameter.
-        If Not DropDownList1.SelectedItem.Text.ToString = "All" Then
+        If Not DropDownList1.SelectedItem.Text = "All" Then
             pStrSQL = pStrSQLA
         Else
             pStrSQL = pStrSQLB
         End If
 
         Try
-            If Not DropDownList1.SelectedItem.Text.ToString = "All" Then
+            If Not DropDownList1.SelectedItem.Text = "All" Then
                 Dim groupCommand As New OdbcCommand(pStrSQL, oConn)
-                groupCommand.Parameters.Add(New OdbcParameter("VendorGroupName", DropDownList1.SelectedItem.Text.ToString))
+                groupCommand.Parameters.Add(New OdbcParameter("VendorGroupName", DropDownList1.SelectedItem.Text))
                 dt = New DataTable
                 Dim groupAdapter As New OdbcDataAdapter(groupCommand)
                 groupAdapter.Fill(dt)
@@ -165,7 +165,7 @@ Public Class Vendor1
             ListBox1.DataValueField = "VendorID"
             ListBox1.DataBind()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
         oConn.Close()
     End Sub
@@ -179,7 +179,7 @@ Public Class Vendor1
             ListBox2.DataValueField = "ProductLevelID"
             ListBox2.DataBind()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
         oConn.Close()
     End Sub
@@ -216,14 +216,14 @@ Public Class Vendor1
             For Each item In ListBox1.Items
                 If item.Selected Then
                     pStrVendor += "?,"
-                    pParams.Add(item.Value.ToString)
+                    pParams.Add(item.Value)
                 End If
             Next
 
             For Each item In ListBox2.Items
                 If item.Selected Then
                     pStrProdLevel += "?,"
-                    pParams.Add(item.Value.ToString)
+                    pParams.Add(item.Value)
                 End If
             Next
 
@@ -237,7 +237,7 @@ Public Class Vendor1
             For Each item In ListBox1.Items
                 If item.Selected Then
                     pStrVendor += "?,"
-                    pParams.Add(item.Value.ToString)
+                    pParams.Add(item.Value)
                 End If
             Next
 
@@ -247,7 +247,7 @@ Public Class Vendor1
             For Each item In ListBox2.Items
                 If item.Selected Then
                     pStrProdLevel += "?,"
-                    pParams.Add(item.Value.ToString)
+                    pParams.Add(item.Value)
                 End If
             Next
 
@@ -416,7 +416,7 @@ Public Class Vendor1
 
 
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
     End Sub
 

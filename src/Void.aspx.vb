@@ -109,7 +109,7 @@ Public Class Void
                 DropDownList1.Items.Add(addItem)
             Next
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
             Exit Sub
         Finally
             oConn.Close()
@@ -131,7 +131,7 @@ Public Class Void
 
     End Sub
     Public Sub mSelectDropDownList1(ByVal sender As Object, ByVal e As EventArgs)
-        If DropDownList1.SelectedValue.ToString = 999 Then
+        If DropDownList1.SelectedValue = 999 Then
             Exit Sub
         End If
         mBindListBox1()
@@ -151,7 +151,7 @@ Public Class Void
     End Sub
     Public Sub mSelectListBox1(ByVal sender As Object, ByVal e As EventArgs)
 
-        If ListBox1.SelectedIndex.ToString = -1 Then
+        If ListBox1.SelectedIndex = -1 Then
             Exit Sub
         End If
 
@@ -465,7 +465,7 @@ Public Class Void
             DataGrid1.DataBind()
 
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
             Exit Sub
 
         Finally
@@ -687,7 +687,7 @@ Public Class Void
             DataGrid1.DataBind()
 
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
             Exit Sub
 
         Finally
@@ -903,7 +903,7 @@ Public Class Void
             DataGrid1.DataBind()
 
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
             Exit Sub
 
         Finally
@@ -920,11 +920,11 @@ Public Class Void
 
         Dim pStrShop, pStrTransaction, pStrGroup, pStrDept As String
 
-        If DropDownList1.SelectedValue.ToString = 999 Then
+        If DropDownList1.SelectedValue = 999 Then
             Return "xxxxx"
         End If
 
-        pStrShop = " And pg.ProductLevelID = " & DropDownList1.SelectedValue.ToString
+        pStrShop = " And pg.ProductLevelID = " & DropDownList1.SelectedValue
 
         If RadioButton1.Checked = True Then
             If txtSelectDate1.Text = "" Then
@@ -942,7 +942,7 @@ Public Class Void
             If pStrTransaction = "xxx" Then Return "xxx"
         End If
 
-        If ListBox1.SelectedIndex.ToString = -1 Then
+        If ListBox1.SelectedIndex = -1 Then
 
             pStrGroup = ""
 
@@ -951,7 +951,7 @@ Public Class Void
             pStrGroup = " And pg.ProductGroupID IN " & getUsr.mSelectListBox(ListBox1)
 
         End If
-        If ListBox2.SelectedIndex.ToString = -1 Then
+        If ListBox2.SelectedIndex = -1 Then
             pStrDept = ""
 
         Else
@@ -966,11 +966,11 @@ Public Class Void
 
         Dim pStrShop, pStrTransaction, pStrGroup, pStrDept As String
 
-        If DropDownList1.SelectedValue.ToString = 999 Then
+        If DropDownList1.SelectedValue = 999 Then
             Return "xxxxx"
         End If
 
-        pStrShop = " And pg.ProductLevelID = " & DropDownList1.SelectedValue.ToString
+        pStrShop = " And pg.ProductLevelID = " & DropDownList1.SelectedValue
 
         If RadioButton1.Checked = True Then
             If txtSelectDate1.Text = "" Then
@@ -988,7 +988,7 @@ Public Class Void
             If pStrTransaction = "xxx" Then Return "xxx"
         End If
 
-        If ListBox1.SelectedIndex.ToString = -1 Then
+        If ListBox1.SelectedIndex = -1 Then
 
             pStrGroup = ""
 
@@ -997,7 +997,7 @@ Public Class Void
             pStrGroup = " And pg.ProductGroupID IN " & getUsr.mSelectListBox(ListBox1)
 
         End If
-        If ListBox2.SelectedIndex.ToString = -1 Then
+        If ListBox2.SelectedIndex = -1 Then
             pStrDept = ""
 
         Else
@@ -1012,11 +1012,11 @@ Public Class Void
 
         Dim pStrShop, pStrTransaction, pStrGroup As String
 
-        If DropDownList1.SelectedValue.ToString = 999 Then
+        If DropDownList1.SelectedValue = 999 Then
             Return "xxxxx"
         End If
 
-        pStrShop = " And pg.ProductLevelID = " & DropDownList1.SelectedValue.ToString
+        pStrShop = " And pg.ProductLevelID = " & DropDownList1.SelectedValue
 
         If RadioButton1.Checked = True Then
             If txtSelectDate1.Text = "" Then
@@ -1034,7 +1034,7 @@ Public Class Void
             If pStrTransaction = "xxx" Then Return "xxx"
         End If
 
-        If ListBox1.SelectedIndex.ToString = -1 Then
+        If ListBox1.SelectedIndex = -1 Then
 
             pStrGroup = ""
 
@@ -1052,11 +1052,11 @@ Public Class Void
 
         Dim pStrShop, pStrTransaction As String
 
-        If DropDownList1.SelectedValue.ToString = 999 Then
+        If DropDownList1.SelectedValue = 999 Then
             Return "xxxxx"
         End If
 
-        pStrShop = " And ot.ShopID = " & DropDownList1.SelectedValue.ToString
+        pStrShop = " And ot.ShopID = " & DropDownList1.SelectedValue
 
         If RadioButton1.Checked = True Then
             If txtSelectDate1.Text = "" Then
@@ -1080,11 +1080,11 @@ Public Class Void
 
         Dim pStrShop, pStrTransaction As String
 
-        If DropDownList1.SelectedValue.ToString = 999 Then
+        If DropDownList1.SelectedValue = 999 Then
             Return "xxxxxx"
         End If
 
-        pStrShop = " And ot.ShopID = " & DropDownList1.SelectedValue.ToString
+        pStrShop = " And ot.ShopID = " & DropDownList1.SelectedValue
 
         If RadioButton1.Checked = True Then
             If txtSelectDate1.Text = "" Then
@@ -1108,11 +1108,11 @@ Public Class Void
 
         Dim pStrShop, pStrTransaction As String
 
-        If DropDownList1.SelectedValue.ToString = 999 Then
+        If DropDownList1.SelectedValue = 999 Then
             Return "xxxxx"
         End If
 
-        pStrShop = " And ot.ShopID = " & DropDownList1.SelectedValue.ToString
+        pStrShop = " And ot.ShopID = " & DropDownList1.SelectedValue
 
         If RadioButton1.Checked = True Then
             If txtSelectDate1.Text = "" Then

@@ -77,7 +77,7 @@ Public Class VoidBill
                 oConn.Close()
             End If
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally
             oConn.Close()
         End Try
@@ -95,7 +95,7 @@ Public Class VoidBill
                 If Not dt.Rows.Count = 0 Then
                     For i = 0 To dt.Rows.Count - 1
                         tmpMonth = dt.Rows(i)("ReceiptMonth")
-                        If tmpMonth.ToString.Length = 1 Then
+                        If tmpMonth.Length = 1 Then
                             tmpMonth = "0" + tmpMonth
                         End If
                         DropDownList2.Items.Add(tmpMonth & dt.Rows(i)("ReceiptYear"))
@@ -105,7 +105,7 @@ Public Class VoidBill
             End If
 
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally
             oConn.Close()
         End Try
@@ -268,7 +268,7 @@ Public Class VoidBill
     Function ChkDataStaff() As String
         Dim pStaff As String
         Dim temp As String
-        If ListBox1.SelectedIndex.ToString <> -1 Then
+        If ListBox1.SelectedIndex <> -1 Then
             pStaff = getUsr.mSelectListBox(ListBox1)
         Else
             pStaff = ""
@@ -343,7 +343,7 @@ Public Class VoidBill
         Dim DateDT As String
         Dim dt2 As New DataTable
         Dim dr As DataRow
-        If DropDownList1.SelectedValue.ToString = "999" Then
+        If DropDownList1.SelectedValue = "999" Then
             DisplayAlert(textTable.Rows(12)("TextParamValue"))
             Exit Sub
         End If
@@ -366,7 +366,7 @@ Public Class VoidBill
         dt2.Columns.Add(New DataColumn("TotalPrice", System.Type.GetType("System.String")))
         dt2.Columns.Add(New DataColumn("SalePrice", System.Type.GetType("System.String")))
         dt2.Columns.Add(New DataColumn("DisCountPrice", System.Type.GetType("System.String")))
-        pStrSQL = "Select DISTINCT od.OrderStatusID,ot.TransactionStatusID,ot.TransactionID,ot.ComputerID,ReceiptMonth,ReceiptYear,ReceiptID,FORMAT(SUM(odd.TotalPrice),2)as TotalPrice,FORMAT(SUM(odd.SalePrice),2)as SalePrice,FORMAT(SUM(odd.TotalPrice-odd.SalePrice),2)as DisCountPrice,Concat(st.StaffFirstName,' ',st.StaffLastName)as StaffName From (OrderTransaction ot,OrderDetail od,Staffs st) Left Join OrderDiscountDetail odd ON od.OrderDetailID = odd.OrderDetailID And ot.ComputerID = odd.ComputerID And od.ComputerID = odd.ComputerID And ot.TransactionID = odd.TransactionID And od.TransactionID = odd.TransactionID Where (ot.TransactionStatusID IN (5,8) or (ot.TransactionStatusID = 2 And od.OrderStatusID In (3,4))) And ot.ComputerID = od.ComputerID And od.VoidStaffID = st.StaffID  And ot.ShopID = " + DropDownList1.SelectedValue.ToString + DateDT + " And ot.TransactionID = od.TransactionID Group By ReceiptID,ReceiptMonth,ReceiptYear Order By  ReceiptMonth,ReceiptID,ReceiptYear DESC"
+        pStrSQL = "Select DISTINCT od.OrderStatusID,ot.TransactionStatusID,ot.TransactionID,ot.ComputerID,ReceiptMonth,ReceiptYear,ReceiptID,FORMAT(SUM(odd.TotalPrice),2)as TotalPrice,FORMAT(SUM(odd.SalePrice),2)as SalePrice,FORMAT(SUM(odd.TotalPrice-odd.SalePrice),2)as DisCountPrice,Concat(st.StaffFirstName,' ',st.StaffLastName)as StaffName From (OrderTransaction ot,OrderDetail od,Staffs st) Left Join OrderDiscountDetail odd ON od.OrderDetailID = odd.OrderDetailID And ot.ComputerID = odd.ComputerID And od.ComputerID = odd.ComputerID And ot.TransactionID = odd.TransactionID And od.TransactionID = odd.TransactionID Where (ot.TransactionStatusID IN (5,8) or (ot.TransactionStatusID = 2 And od.OrderStatusID In (3,4))) And ot.ComputerID = od.ComputerID And od.VoidStaffID = st.StaffID  And ot.ShopID = " + DropDownList1.SelectedValue + DateDT + " And ot.TransactionID = od.TransactionID Group By ReceiptID,ReceiptMonth,ReceiptYear Order By  ReceiptMonth,ReceiptID,ReceiptYear DESC"
         Try
             dt = ListDataMember(pStrSQL, oConn)
 
@@ -378,7 +378,7 @@ Public Class VoidBill
             End If
 
             dr = dt2.NewRow
-            dr("ReceiptNo") = DropDownList1.SelectedItem.Text.ToString
+            dr("ReceiptNo") = DropDownList1.SelectedItem.Text
             dt2.Rows.Add(dr)
             For i = 0 To dt.Rows.Count - 1
                 dr = dt2.NewRow
@@ -424,7 +424,7 @@ Public Class VoidBill
             DataGrid1.DataSource = dt2
             DataGrid1.DataBind()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally
             oConn.Close()
         End Try
@@ -434,7 +434,7 @@ Public Class VoidBill
     Sub OrderByStaff()
         Dim tmpPrice, DiscountPrice, SalePrice As Double
         Dim DateDT As String
-        If DropDownList1.SelectedValue.ToString = "999" Then
+        If DropDownList1.SelectedValue = "999" Then
             DisplayAlert(textTable.Rows(12)("TextParamValue"))
             Exit Sub
         End If
@@ -457,9 +457,9 @@ Public Class VoidBill
         Dim tmpSQL, tmpSQL1 As String
 
         If ListBox1.SelectedIndex = -1 Then
-            tmpSQL1 = "Select DISTINCT st.StaffID,Concat(st.StaffFirstName,' ',st.StaffLastName)as staffName From Staffs st,OrderTransaction ot Where ot.VoidStaffID = st.StaffID  And ot.ShopID = " + DropDownList1.SelectedValue.ToString + DateDT
+            tmpSQL1 = "Select DISTINCT st.StaffID,Concat(st.StaffFirstName,' ',st.StaffLastName)as staffName From Staffs st,OrderTransaction ot Where ot.VoidStaffID = st.StaffID  And ot.ShopID = " + DropDownList1.SelectedValue + DateDT
         Else
-            tmpSQL1 = "Select DISTINCT st.StaffID,Concat(st.StaffFirstName,' ',st.StaffLastName)as staffName From Staffs st,OrderTransaction ot Where ot.VoidStaffID = st.StaffID And StaffID IN " + getUsr.mSelectListBox(ListBox1) + " And ot.ShopID = " + DropDownList1.SelectedValue.ToString + DateDT
+            tmpSQL1 = "Select DISTINCT st.StaffID,Concat(st.StaffFirstName,' ',st.StaffLastName)as staffName From Staffs st,OrderTransaction ot Where ot.VoidStaffID = st.StaffID And StaffID IN " + getUsr.mSelectListBox(ListBox1) + " And ot.ShopID = " + DropDownList1.SelectedValue + DateDT
         End If
         Try
             dt2.Columns.Add(New DataColumn("ReceiptNo", System.Type.GetType("System.String")))
@@ -474,7 +474,7 @@ Public Class VoidBill
             Else
                 If dt.Rows.Count = 1 Then
 
-                    tmpSQL = "Select DISTINCT ot.TransactionID,ot.ComputerID,ReceiptMonth,ReceiptYear,ReceiptID,FORMAT(SUM(odd.TotalPrice),2)as TotalPrice,FORMAT(SUM(odd.SalePrice),2)as SalePrice,FORMAT(SUM(odd.TotalPrice-odd.SalePrice),2)as DisCountPrice,Concat(st.StaffFirstName,' ',st.StaffLastName)as StaffName From (OrderTransaction ot,OrderDetail od,Staffs st) Left Join OrderDiscountDetail odd ON od.OrderDetailID = odd.OrderDetailID And ot.ComputerID = odd.ComputerID And od.ComputerID = odd.ComputerID And ot.TransactionID = odd.TransactionID And od.TransactionID = odd.TransactionID Where (ot.TransactionStatusID IN (5,8) or (ot.TransactionStatusID = 2 And od.OrderStatusID In (3,4))) And ot.ComputerID = od.ComputerID And od.VoidStaffID = st.StaffID And ot.TransactionID = od.TransactionID  And ot.ShopID = " + DropDownList1.SelectedValue.ToString + " And ((ot.VoidStaffID = " & dt.Rows(0)("StaffID") & ") OR ( od.VoidStaffID = " & dt.Rows(0)("StaffID") & " ))" & DateDT & " Group By ReceiptID,ReceiptMonth,ReceiptYear Order By  ReceiptMonth,ReceiptID,ReceiptYear DESC"
+                    tmpSQL = "Select DISTINCT ot.TransactionID,ot.ComputerID,ReceiptMonth,ReceiptYear,ReceiptID,FORMAT(SUM(odd.TotalPrice),2)as TotalPrice,FORMAT(SUM(odd.SalePrice),2)as SalePrice,FORMAT(SUM(odd.TotalPrice-odd.SalePrice),2)as DisCountPrice,Concat(st.StaffFirstName,' ',st.StaffLastName)as StaffName From (OrderTransaction ot,OrderDetail od,Staffs st) Left Join OrderDiscountDetail odd ON od.OrderDetailID = odd.OrderDetailID And ot.ComputerID = odd.ComputerID And od.ComputerID = odd.ComputerID And ot.TransactionID = odd.TransactionID And od.TransactionID = odd.TransactionID Where (ot.TransactionStatusID IN (5,8) or (ot.TransactionStatusID = 2 And od.OrderStatusID In (3,4))) And ot.ComputerID = od.ComputerID And od.VoidStaffID = st.StaffID And ot.TransactionID = od.TransactionID  And ot.ShopID = " + DropDownList1.SelectedValue + " And ((ot.VoidStaffID = " & dt.Rows(0)("StaffID") & ") OR ( od.VoidStaffID = " & dt.Rows(0)("StaffID") & " ))" & DateDT & " Group By ReceiptID,ReceiptMonth,ReceiptYear Order By  ReceiptMonth,ReceiptID,ReceiptYear DESC"
                     dtOrder = ListDataMember(tmpSQL, oConn)
 
                     If dtOrder.Rows.Count = 0 Then
@@ -482,7 +482,7 @@ Public Class VoidBill
                         DataGrid2.DataBind()
                     Else
                         dr = dt2.NewRow
-                        dr("ReceiptNo") = DropDownList1.SelectedItem.Text.ToString
+                        dr("ReceiptNo") = DropDownList1.SelectedItem.Text
                         dt2.Rows.Add(dr)
                         dr = dt2.NewRow
                         dr("ReceiptNo") = dtOrder.Rows(0)("StaffName")
@@ -527,7 +527,7 @@ Public Class VoidBill
                 Else
                     For i = 0 To dt.Rows.Count - 1
                         tmpPrice = 0 : DiscountPrice = 0 : SalePrice = 0
-                        tmpSQL = "Select DISTINCT ot.TransactionID,ot.ComputerID,ReceiptMonth,ReceiptYear,ReceiptID,FORMAT(SUM(odd.TotalPrice),2)as TotalPrice,FORMAT(SUM(odd.SalePrice),2)as SalePrice,FORMAT(SUM(odd.TotalPrice-odd.SalePrice),2)as DisCountPrice,Concat(st.StaffFirstName,' ',st.StaffLastName)as StaffName From (OrderTransaction ot,OrderDetail od,Staffs st) Left Join OrderDiscountDetail odd ON od.OrderDetailID = odd.OrderDetailID And ot.ComputerID = odd.ComputerID And od.ComputerID = odd.ComputerID And ot.TransactionID = odd.TransactionID And od.TransactionID = odd.TransactionID Where (ot.TransactionStatusID IN (5,8) or (ot.TransactionStatusID = 2 And od.OrderStatusID In (3,4))) And ot.ComputerID = od.ComputerID And od.VoidStaffID = st.StaffID  And ((ot.VoidStaffID = " & dt.Rows(i)("StaffID") & ") OR ( od.VoidStaffID = " & dt.Rows(i)("StaffID") & " ))" & DateDT & " And ot.ShopID = " & DropDownList1.SelectedValue.ToString & " And ot.TransactionID = od.TransactionID Group By ReceiptID,ReceiptMonth,ReceiptYear Order By  ReceiptMonth,ReceiptID,ReceiptYear DESC"
+                        tmpSQL = "Select DISTINCT ot.TransactionID,ot.ComputerID,ReceiptMonth,ReceiptYear,ReceiptID,FORMAT(SUM(odd.TotalPrice),2)as TotalPrice,FORMAT(SUM(odd.SalePrice),2)as SalePrice,FORMAT(SUM(odd.TotalPrice-odd.SalePrice),2)as DisCountPrice,Concat(st.StaffFirstName,' ',st.StaffLastName)as StaffName From (OrderTransaction ot,OrderDetail od,Staffs st) Left Join OrderDiscountDetail odd ON od.OrderDetailID = odd.OrderDetailID And ot.ComputerID = odd.ComputerID And od.ComputerID = odd.ComputerID And ot.TransactionID = odd.TransactionID And od.TransactionID = odd.TransactionID Where (ot.TransactionStatusID IN (5,8) or (ot.TransactionStatusID = 2 And od.OrderStatusID In (3,4))) And ot.ComputerID = od.ComputerID And od.VoidStaffID = st.StaffID  And ((ot.VoidStaffID = " & dt.Rows(i)("StaffID") & ") OR ( od.VoidStaffID = " & dt.Rows(i)("StaffID") & " ))" & DateDT & " And ot.ShopID = " & DropDownList1.SelectedValue & " And ot.TransactionID = od.TransactionID Group By ReceiptID,ReceiptMonth,ReceiptYear Order By  ReceiptMonth,ReceiptID,ReceiptYear DESC"
                         dtOrder = ListDataMember(tmpSQL, oConn)
                         If dtOrder.Rows.Count = 0 Then
                             DataGrid2.DataSource = dt2
@@ -536,7 +536,7 @@ Public Class VoidBill
                             Continue For
                         Else
                             dr = dt2.NewRow
-                            dr("ReceiptNo") = DropDownList1.SelectedItem.Text.ToString
+                            dr("ReceiptNo") = DropDownList1.SelectedItem.Text
                             dt2.Rows.Add(dr)
                             dr = dt2.NewRow
                             dr("ReceiptNo") = dt.Rows(i)("StaffName")
@@ -583,7 +583,7 @@ Public Class VoidBill
                 End If
             End If
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally
             oConn.Close()
         End Try
@@ -591,7 +591,7 @@ Public Class VoidBill
     Sub OrderSearch()
 
         Dim DateDT As String
-        If DropDownList1.SelectedValue.ToString = "999" Then
+        If DropDownList1.SelectedValue = "999" Then
             DisplayAlert(textTable.Rows(12)("TextParamValue"))
             Exit Sub
         End If
@@ -616,7 +616,7 @@ Public Class VoidBill
         dt2.Columns.Add(New DataColumn("SalePrice", System.Type.GetType("System.String")))
         dt2.Columns.Add(New DataColumn("DisCountPrice", System.Type.GetType("System.String")))
         getDataDropDownList2()
-        pStrSQL = "Select DISTINCT ot.TransactionStatusID,od.OrderStatusID,ot.TransactionID,ot.ComputerID,ReceiptMonth,ReceiptYear,ReceiptID,FORMAT(SUM(odd.TotalPrice),2)as TotalPrice,FORMAT(SUM(odd.SalePrice),2)as SalePrice,FORMAT(SUM(odd.TotalPrice-odd.SalePrice),2)as DisCountPrice,Concat(st.StaffFirstName,' ',st.StaffLastName)as StaffName From (OrderTransaction ot,OrderDetail od,Staffs st) Left Join OrderDiscountDetail odd ON od.OrderDetailID = odd.OrderDetailID And ot.ComputerID = odd.ComputerID And od.ComputerID = odd.ComputerID And ot.TransactionID = odd.TransactionID And od.TransactionID = odd.TransactionID Where (ot.TransactionStatusID IN (5,8) or (ot.TransactionStatusID = 2 And od.OrderStatusID In (3,4))) And ot.ComputerID = od.ComputerID  And ot.ReceiptYear = " & ViewState("intYear") & " And ot.ReceiptMonth = " & ViewState("intMonth") & " And ot.ReceiptID = " & ChktxtReceiptID() & DateDT & " And ot.ShopID = " & DropDownList1.SelectedValue.ToString & " And od.VoidStaffID = st.StaffID And ot.TransactionID = od.TransactionID Group By ReceiptID,ReceiptMonth,ReceiptYear Order By  ReceiptMonth,ReceiptID,ReceiptYear DESC"
+        pStrSQL = "Select DISTINCT ot.TransactionStatusID,od.OrderStatusID,ot.TransactionID,ot.ComputerID,ReceiptMonth,ReceiptYear,ReceiptID,FORMAT(SUM(odd.TotalPrice),2)as TotalPrice,FORMAT(SUM(odd.SalePrice),2)as SalePrice,FORMAT(SUM(odd.TotalPrice-odd.SalePrice),2)as DisCountPrice,Concat(st.StaffFirstName,' ',st.StaffLastName)as StaffName From (OrderTransaction ot,OrderDetail od,Staffs st) Left Join OrderDiscountDetail odd ON od.OrderDetailID = odd.OrderDetailID And ot.ComputerID = odd.ComputerID And od.ComputerID = odd.ComputerID And ot.TransactionID = odd.TransactionID And od.TransactionID = odd.TransactionID Where (ot.TransactionStatusID IN (5,8) or (ot.TransactionStatusID = 2 And od.OrderStatusID In (3,4))) And ot.ComputerID = od.ComputerID  And ot.ReceiptYear = " & ViewState("intYear") & " And ot.ReceiptMonth = " & ViewState("intMonth") & " And ot.ReceiptID = " & ChktxtReceiptID() & DateDT & " And ot.ShopID = " & DropDownList1.SelectedValue & " And od.VoidStaffID = st.StaffID And ot.TransactionID = od.TransactionID Group By ReceiptID,ReceiptMonth,ReceiptYear Order By  ReceiptMonth,ReceiptID,ReceiptYear DESC"
         Try
             dt = ListDataMember(pStrSQL, oConn)
             If dt.Rows.Count = 0 Then
@@ -627,7 +627,7 @@ Public Class VoidBill
 
 
             dr = dt2.NewRow
-            dr("ReceiptNo") = DropDownList1.SelectedItem.Text.ToString
+            dr("ReceiptNo") = DropDownList1.SelectedItem.Text
             dt2.Rows.Add(dr)
             dr = dt2.NewRow
             dr("ReceiptNo") = getUsr.getAHrefPopUp(GentCode(dt.Rows(0)("TransactionID"), dt.Rows(0)("ComputerID"), oConn), "Detail.aspx?TransactionID=" & dt.Rows(0)("TransactionID") & "&ComputerID=" & dt.Rows(0)("ComputerID"), 450, 300)
@@ -664,7 +664,7 @@ Public Class VoidBill
             DataGrid1.DataSource = dt2
             DataGrid1.DataBind()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally
             oConn.Close()
         End Try

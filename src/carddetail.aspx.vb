@@ -168,7 +168,7 @@ Public Class CardDetail
                 total += Amount
                 dt_new.Rows(index).Item("Total") = Format(total, "##,##0.00")
             Next
-            RcdCount = dt.Rows.Count.ToString
+            RcdCount = dt.Rows.Count
             ' The page index is reset only on first load, so a postback keeps the page chosen in
             ' pageDataGrid.
             If Not Page.IsPostBack Then
@@ -193,7 +193,7 @@ Public Class CardDetail
             DataGrid1.DataBind()
 
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
     End Sub
 

@@ -174,7 +174,7 @@ Public Class OtherFood1
             ListBox1.DataBind()
             oConn.Close()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally
             oConn.Close()
         End Try
@@ -226,7 +226,7 @@ Public Class OtherFood1
             DataGrid1.DataSource = dt
             DataGrid1.DataBind()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         Finally
             oConn.Close()
         End Try

@@ -109,7 +109,7 @@ Public Class BankDetail
             DataGrid1.DataSource = oRsItem
             DataGrid1.DataBind()
         Catch ex As Exception
-            DisplayAlert(ex.Message.ToString)
+            DisplayAlert(ex.Message)
         End Try
 
         ' The card type and bank name come from the query string, so they are HTML-encoded before
