@@ -56,7 +56,6 @@ Public Class CardDetail2
     Dim mStrDateEnd As String
     Dim dt1 As DataTable
     Dim runningSum As Single = 0
-    Private ResultCount As Integer
     Dim getPageText As New POSMySQL.POSControl.DefaultText
     Dim textTable As New DataTable
 
@@ -99,7 +98,6 @@ Public Class CardDetail2
 
     Sub myBindData()
         Dim dt As DataTable, dtNew As DataTable
-        Dim oClsWeb As New SYNClass.ClassWeb
         Dim i As Integer
         Dim SQLSTR1 As String
 
@@ -152,7 +150,7 @@ Public Class CardDetail2
             dtNew.Columns.Add(New DataColumn("Total", Type.GetType("System.String")))
 
             dtNew.Rows(0).Item("Total") = 0
-            Dim amount As Double, total As Double, SQLSTR111 As String
+            Dim amount As Double, total As Double
             For i = 0 To dt.Rows.Count - 1
                 ' A row with either ID at 0 has no sale to show. It gets the caption from text row
                 ' 12 and its amount in blue.
@@ -165,7 +163,6 @@ Public Class CardDetail2
                     dtNew.Rows(i).Item("StaffName") = "<strong><font color='#0000FF'>" & dtNew.Rows(i).Item("StaffName") & " </font></strong> "
                     dtNew.Rows(i).Item("Total") = "<strong><font color='#0000FF'>" & dtNew.Rows(i).Item("Total") & " </font></strong> "
                 Else
-                    SQLSTR111 = SYNClass.ClassWeb.GentCode(dt.Rows(i).Item("Transactionid"), dt.Rows(i).Item("Computerid"), oConn)
                     dtNew.Rows(i).Item("Transactionid1") = SYNClass.ClassWeb.GentCode(dtNew.Rows(i).Item("Transactionid"), dtNew.Rows(i).Item("Computerid"), oConn)
 
                     amount = dt.Rows(i).Item("Amount")
@@ -186,8 +183,6 @@ Public Class CardDetail2
             If Not Page.IsPostBack Then
                 DataGrid1.CurrentPageIndex = 0
             End If
-
-            ResultCount = RcdCount
 
             RecordCount.Text = "<b><font color=red>" & RcdCount & "</font> records found"
 

@@ -60,9 +60,7 @@ Public Class Comment
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim dtComment As New DataTable
         Dim drComment As DataRow
-        Dim tStrSQL As String
         Dim tmp As String
-        Dim oTrans As OdbcTransaction
 
 
         dtComment.Columns.Add(New DataColumn("Comment", Type.GetType("System.String")))

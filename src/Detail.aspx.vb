@@ -38,12 +38,9 @@ Public Class Detail
 #End Region
 
     Public Sub DisplayAlert(ByVal message As String)
-        'Clean up message & add escape characters so that 
-        'quotes won't cause problems:
-        Dim guid As String = System.Guid.NewGuid().ToString()
         ' A new GUID key per call means every alert is registered, because a block whose key is
         ' already registered is not added again.
-        Me.RegisterClientScriptBlock(guid, "<script language=""JavaScript"">" + GetAlertScript(message) + "</script>")
+        Me.RegisterClientScriptBlock(System.Guid.NewGuid().ToString(), "<script language=""JavaScript"">" + GetAlertScript(message) + "</script>")
         End Sub
 
         Public Function GetAlertScript(ByVal message As String) As String

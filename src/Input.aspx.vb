@@ -310,7 +310,6 @@ Public Class input
         Dim pNote As String
         Dim pFirstName As String
         Dim pTelephone As String
-        Dim mID As Integer
         Dim oTrans As OdbcTransaction
         Dim pTime As String
         Dim pStrDateTime As String
@@ -395,7 +394,7 @@ Public Class input
                "Values ('" & ViewState("MemberID") & "','" & SqlText(pTelephone) & "','" & SqlText(pFirstName) & "','" & SqlText(pLastName) & "'," & pStrDateTime & ",'" & SqlText(pNote) & "','0',NOW(),'" & Session("StaffID") & "')"
         oTrans = oConn.BeginTransaction(IsolationLevel.Serializable)
         Try
-            mID = ClassWeb.InsertDataMember(pStrSQL, oConn, oTrans)
+            ClassWeb.InsertDataMember(pStrSQL, oConn, oTrans)
             oTrans.Commit()
             DisplayAlert("Insert Complete!")
             Exit Sub

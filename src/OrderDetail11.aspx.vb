@@ -81,7 +81,6 @@ Public Class OrderDetail11
 
     Sub myBindData()
         Dim dt As DataTable
-        Dim oClsWeb As New SYNClass.ClassWeb
         Dim i As Integer
         Dim SQLSTR1 As String
         Dim SQLSTR11 As String

@@ -260,12 +260,9 @@ Public Class PrePaidFill
                         dr.Item("CardID") = dt.Rows(i).Item("CardID")
                         dr.Item("Membername") = dt.Rows(i).Item("Membername")
                         dr.Item("CreateDate") = dt.Rows(i).Item("CreateDate")
-                        dr.Item("Membername") = dt.Rows(i).Item("Membername")
                         dr.Item("Status") = textTable.Rows(13).Item("TextParamValue")
 
-                        Dim t As Double
-                        t = Math.Abs(CDbl(dt.Rows(i).Item("Amount")))
-                        dr.Item("Amount") = Format(CDbl(t), "(##,##0.00)")
+                        dr.Item("Amount") = Format(Math.Abs(CDbl(dt.Rows(i).Item("Amount"))), "(##,##0.00)")
 
                         dtReport.Rows.Add(dr)
                     Else
@@ -276,7 +273,6 @@ Public Class PrePaidFill
                         dr.Item("Amount") = dt.Rows(i).Item("Amount")
                         dr.Item("Membername") = dt.Rows(i).Item("Membername")
                         dr.Item("CreateDate") = dt.Rows(i).Item("CreateDate")
-                        dr.Item("Membername") = dt.Rows(i).Item("Membername")
                         ' Zero and positive amounts get the status in text row 12.
                         dr.Item("Status") = textTable.Rows(12).Item("TextParamValue")
                         dtReport.Rows.Add(dr)

@@ -257,9 +257,8 @@ Public Class Search
 
     Private Sub btnApp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApp.Click
         DataGrid1.CurrentPageIndex = 0
-        Dim strMemberID, strName, strLast, strTel, strNote As String
+        Dim strName, strLast As String
         Dim oTrans As OdbcTransaction
-        Dim i, a As Integer
 
         Panel1.Visible = True
         Panel2.Visible = False
@@ -271,7 +270,6 @@ Public Class Search
         If txtNote.Text = "" Then
             DisplayAlert(textTable.Rows(13).Item("TextParamValue"))
         Else
-            strNote = Trim(txtNote.Text)
             If txtName.Text = "" Then
                 DisplayAlert(textTable.Rows(14).Item("TextParamValue"))
             Else
@@ -287,7 +285,7 @@ Public Class Search
 
                     oTrans = oConn.BeginTransaction(IsolationLevel.RepeatableRead)
                     Try
-                        i = InsertDataMember(pStrSQL, oConn, oTrans)
+                        InsertDataMember(pStrSQL, oConn, oTrans)
                         oTrans.Commit()
                         DisplayAlert(textTable.Rows(18).Item("TextParamValue"))
                     Catch ex As Exception
@@ -343,21 +341,12 @@ Public Class Search
     End Sub
 
     Private Sub btnUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUpdate.Click
-        Dim RowCount As Integer
         Dim myCheckbox As CheckBox
         Dim strMemberID As String
-        Dim GridItem As Integer
         Dim i As Integer
         Dim strID As String
-        Dim pBuildSQL As String
         Dim strUpd As String
-        Dim a As Integer
         Dim oTrans As OdbcTransaction
-
-        RowCount = DataGrid1.Items.Count
-        Dim ArrUpd(RowCount) As String
-
-        GridItem = 0
 
         Panel1.Visible = True
         Panel2.Visible = True
@@ -366,7 +355,6 @@ Public Class Search
             myCheckbox = CType(DataGrid1.Items(i).FindControl("CheckBox1"), CheckBox)
             If myCheckbox.Checked = True Then
                 strMemberID = CType(DataGrid1.Items(i).FindControl("Label9"), Label).Text
-                ArrUpd(i) = strMemberID
                 strID = strID + strMemberID + ","
             End If
         Next
@@ -382,7 +370,7 @@ Public Class Search
 
         oTrans = oConn.BeginTransaction(IsolationLevel.RepeatableRead)
         Try
-            a = InsertDataMember(strUpd, oConn, oTrans)
+            InsertDataMember(strUpd, oConn, oTrans)
             oTrans.Commit()
             DisplayAlert("Update Complete!")
         Catch ex As Exception

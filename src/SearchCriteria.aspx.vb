@@ -262,15 +262,13 @@ Public Class SearchCriteria
     Public Sub mBindDropDownList5()
         Dim objItem As New ListItem
         Dim strSQL As String = "Select DISTINCT ProductGroupID,ProductGroupName From ProductGroup  Where not (Deleted = 1) And ProductlevelID =" & SqlNumber(DropDownList1.SelectedValue) & ";"
-        Dim textGetAll As String
 
 
         Try
             dt = ListDataMember(strSQL, oConn)
 
             DropDownList5.Items.Clear()
-            textGetAll = textTable.Rows(13).Item("TextParamValue")
-            objItem.Text = textGetAll
+            objItem.Text = textTable.Rows(13).Item("TextParamValue")
             objItem.Value = "999"
             DropDownList5.Items.Add(objItem)
 
@@ -297,7 +295,6 @@ Public Class SearchCriteria
         Dim strSQL As String = "Select DISTINCT ProductDeptID,ProductDeptName From ProductDept pd,ProductGroup pg  Where not (pd.Deleted = 1) And pd.ProductGroupID = pg.ProductGroupID " & _
                                 "  And pg.ProductlevelID =" & SqlNumber(DropDownList1.SelectedValue) & " And pd.ProductGroupID = " & SqlNumber(DropDownList5.SelectedValue) & ";"
 
-        Dim textGetAll As String
 
 
         Try
@@ -305,8 +302,7 @@ Public Class SearchCriteria
 
             DropDownList6.Items.Clear()
             objItem = New ListItem
-            textGetAll = textTable.Rows(13).Item("TextParamValue")
-            objItem.Text = textGetAll
+            objItem.Text = textTable.Rows(13).Item("TextParamValue")
             objItem.Value = "999"
             DropDownList6.Items.Add(objItem)
 
@@ -372,7 +368,6 @@ Public Class SearchCriteria
     End Function
 
     Public Function ChkData() As String
-        Dim tempString As String
         Dim mySQL As String = "Select ProductName,SUM(od.Amount)as Amount,SUM(odd.salePrice)as salePrice,SUM(ot.OtherAmountDiscount)as OtherAmountDiscount From OrderDetail od,OrderTransaction ot,Products pd,OrderDiscountDetail odd, ProductDept pt,ProductGroup pg " & _
                               "Where (!(ot.Deleted = 1 || od.Deleted = 1 || pt.Deleted = 1 || pg.Deleted = 1 || pd.Deleted = 1) " & _
                                 "&& ot.ShopID = " & SqlNumber(DropDownList1.SelectedValue) & _
@@ -380,9 +375,7 @@ Public Class SearchCriteria
                                 " && pg.ProductLevelID = ot.ShopID" & _
                                 " && od.ComputerID = ot.ComputerID && od.ComputerID =  odd.ComputerID && odd.ComputerID = ot.ComputerID && od.orderDetailID = odd.orderDetailID && pt.ProductGroupID = pg.ProductGroupID && pd.ProductDeptID = pt.ProductDeptID && od.ProductID = odd.FoodID && od.ProductID = pd.ProductID "
         Dim strGroupBy As String = " && od.TransactionID = ot.TransactionID && od.TransactionID = odd.TransactionID && ot.TransactionID = odd.TransactionID Group By od.ProductID"
-        tempString = mySQL & Me.ViewState("myStrSQL") & ChkDataLast() & strGroupBy
-
-        Return tempString
+        Return mySQL & Me.ViewState("myStrSQL") & ChkDataLast() & strGroupBy
     End Function
 
     Public Sub mBindData(ByVal pOrder As String, ByVal pOrderBy As String)

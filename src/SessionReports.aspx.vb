@@ -148,9 +148,9 @@ Public Class SessionReports
         Return " And ot.ShopID = " & DropDownList1.SelectedValue
     End Function
     Sub mBindData()
-        Dim drow As DataRow, strSum As Double, dSumTotalPrice As Double, sCmd As String, strOpt As String
-        Dim strGroupName As String, ProductLevelNameSm As String, ChargeSum As Double
-        Dim ddSum As Double, ddTotalPrice As Double, NetValue As Double, OtherAmountDiscount1 As Double, strSumT As Double
+        Dim strSum As Double, dSumTotalPrice As Double, sCmd As String
+        Dim strGroupName As String, ChargeSum As Double
+        Dim ddTotalPrice As Double, NetValue As Double, OtherAmountDiscount1 As Double, strSumT As Double
         Dim MemberDiscount1 As Double, StaffDiscount1 As Double, CouponDiscount1 As Double, OtherPercentDiscount1 As Double
         Dim VoucherDiscount1 As Double, PricePromotionDiscount1 As Double, EachProductOtherDiscount1 As Double
         Dim ServiceCharge1 As Double, sessionRows() As DataRow
@@ -160,7 +160,6 @@ Public Class SessionReports
             DisplayAlert(textTable.Rows(17)("TextParamValue"))
             Return
         End If
-        strOpt = ""
         Dim strCmdT As String = "Select ss.ComputerID,SessionID,pl.ProductLevelName,pl.ProductLevelID,Concat(StaffFirstName,' ',StaffLastName)as StaffName," _
         & "DATE_FORMAT(OpenSessionDateTime,'%T')as OpenSessionDateTime," _
         & "DATE_FORMAT(CloseSessionDateTime,'%T')as CloseSessionDateTime,SessionDate,cn.ComputerName,ss.OpenSessionAmount" _
@@ -279,7 +278,6 @@ Public Class SessionReports
                             ' total across all departments. For example, departments of 10.00,
                             ' 20.00 and 5.00 give 35.00, however many groups there are.
                             dSumTotalPrice = dSumTotalPrice + dt01.Rows(k)("TotalPrice")
-                            ddSum = ddSum + dt01.Rows(k)("Amount")
 
 
                             MemberDiscount1 = MemberDiscount1 + dt01.Rows(k)("MemberDiscount")
@@ -401,7 +399,7 @@ Public Class SessionReports
                 dr1("TotalPrice") = Format(NetValue, "##,##0.00")
                 dt1.Rows.Add(dr1)
 
-                Dim TotalCashOpen(10) As Double, SumCashOpen As Double
+                Dim SumCashOpen As Double
                 ' Cash is net takings plus the opening float. For example, a net of 35.00 with a
                 ' float of 100 gives 135.00.
                 SumCashOpen = NetValue + CDbl(dt.Rows(i)("OpenSessionAmount"))

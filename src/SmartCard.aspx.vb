@@ -217,7 +217,6 @@ Public Class SmartCard
     Sub myBindData(ByVal pStrSQL As String)
         Dim mdt As New DataTable
         Dim intj As Integer
-        Dim dr As DataRow
 
         Try
             mdt = ClassWeb.ListDataMember(pStrSQL, oConn)

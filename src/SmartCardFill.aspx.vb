@@ -159,7 +159,6 @@ Public Class SmartCardFill
                     datShowRow.Item("CardID") = dt.Rows(i).Item("CardID")
                     datShowRow.Item("Membername") = dt.Rows(i).Item("Membername")
                     datShowRow.Item("CreateDate") = dt.Rows(i).Item("CreateDate")
-                    datShowRow.Item("Membername") = dt.Rows(i).Item("Membername")
                     datShowRow.Item("Status") = textTable.Rows(13).Item("TextParamValue")
                     dblAmount = Math.Abs(CDbl(dt.Rows(i).Item("Amount")))
                     ' Format(1234.5, "(##,##0.00)") gives "(1,234.50)".
@@ -173,7 +172,6 @@ Public Class SmartCardFill
                     datShowRow.Item("Amount") = dt.Rows(i).Item("Amount")
                     datShowRow.Item("Membername") = dt.Rows(i).Item("Membername")
                     datShowRow.Item("CreateDate") = dt.Rows(i).Item("CreateDate")
-                    datShowRow.Item("Membername") = dt.Rows(i).Item("Membername")
                     datShowRow.Item("Status") = textTable.Rows(12).Item("TextParamValue")
                     datShow.Rows.Add(datShowRow)
                 End If

@@ -60,12 +60,11 @@ Public Class Transaction
         Dim RowCnt As Integer
         Dim strSQL As String
         Dim strSQLPay As String
-        Dim usr As New SYNClass.ClassWeb
         Dim couponDiscount, memberDiscount, otherPercentDiscount, eachProductDiscount, promotionDiscount, voucherDiscount, staffDiscount As Double
         Label1.Text = ClassWeb.GentCode(Request.QueryString("TransactionID"), Request.QueryString("ComputerID"), oConn)
 
         Dim dr As DataRow
-        Dim ttprice, totalsale As Double
+        Dim totalsale As Double
         Dim totalamount As Integer
 
         Dim transactionID As Long
@@ -80,7 +79,6 @@ Public Class Transaction
             dtgetData = ClassWeb.ListDataMember(strSQL, oConn)
             tmpDV = ClassWeb.ListDataMember(strSQLPay, oConn)
 
-            Label1.Text = ClassWeb.GentCode(Request.QueryString("TransactionID"), Request.QueryString("ComputerID"), oConn)
             memberDiscount = 0
             staffDiscount = 0
             couponDiscount = 0
@@ -90,7 +88,6 @@ Public Class Transaction
             promotionDiscount = 0
             For RowCnt = 0 To dtgetData.Rows.Count - 1
                 totalsale += dtgetData.Rows(RowCnt)("SalePrice")
-                ttprice += dtgetData.Rows(RowCnt)("TotalRetailPrice")
                 memberDiscount += CDbl(dtgetData.Rows(RowCnt)("MemberDiscount"))
                 staffDiscount += CDbl(dtgetData.Rows(RowCnt)("StaffDiscount"))
                 couponDiscount += CDbl(dtgetData.Rows(RowCnt)("CouponDiscount"))

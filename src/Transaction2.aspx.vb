@@ -54,13 +54,11 @@ Public Class Transaction2
     End Sub
 
     Sub myBindData()
-        Dim strSQL, strSQL2, strConcat As String
+        Dim strSQL, strSQL2 As String
         Dim i As Integer
         Dim dt, dt2 As DataTable
         Dim drNew As DataRow
-        Dim dblSum As Double
         Dim dblSum2 As Double
-        Dim wClass As SYNClass.ClassWeb = New SYNClass.ClassWeb
         strSQL = "select DISTINCT od.OrderDetailID,pd.ProductName,FORMAT(ot.SalePrice,2) as SalePrice, FORMAT(od.Amount,0) as Amount,TotalRetailPrice" & _
                  " from orderdetail od,OrderDiscountDetail ot,Products pd,PayDetail pt where od.productsettype <> -1 and (od.transactionid = " & QueryNumber("TransactionID") & _
                  " And od.ComputerID = " & QueryNumber("ComputerID") & _
@@ -81,7 +79,6 @@ Public Class Transaction2
             For i = 0 To dt.Rows.Count - 1
                 ' SalePrice comes back from FORMAT as text and is converted implicitly when added.
                 dblSum2 += dt.Rows(i).Item("SalePrice")
-                dblSum += dt.Rows(i).Item("TotalRetailPrice")
             Next
             drNew = dt.NewRow
             ' Cells carry HTML markup, so the grid column must render it without encoding.

@@ -302,7 +302,6 @@ Public Class Vendor1
     Public Sub mBindData()
         Dim tmpTable As New DataTable
         Dim dr As DataRow
-        Dim pStrSQLVendor As String
         Dim SumPriceTotal As Double
         Dim DocDateTemp As String
 
@@ -316,7 +315,6 @@ Public Class Vendor1
         End If
 
         Try
-            Dim DocNo As String
             Dim DocNoIn As String
             Dim listCommand As New OdbcCommand(pStrSQL, oConn)
             Dim p As Integer

@@ -931,8 +931,7 @@ Public Class Void
                 pStrTransaction = ""
             Else
                 Dim strDate As String = Trim(txtSelectDate1.Text)
-                Dim ans As Boolean = IsDate(strDate)
-                If ans = False Then
+                If Not IsDate(strDate) Then
                     Return "xxx"
                 End If
                 pStrTransaction = " And odd.SaleDate = " & ClassWeb.FormatDate(CDate(strDate))
@@ -977,8 +976,7 @@ Public Class Void
                 pStrTransaction = ""
             Else
                 Dim strDate As String = Trim(txtSelectDate1.Text)
-                Dim ans As Boolean = IsDate(strDate)
-                If ans = False Then
+                If Not IsDate(strDate) Then
                     Return "xxx"
                 End If
                 pStrTransaction = " And odd.SaleDate = " & ClassWeb.FormatDate(CDate(strDate))
@@ -1023,8 +1021,7 @@ Public Class Void
                 pStrTransaction = ""
             Else
                 Dim strDate As String = Trim(txtSelectDate1.Text)
-                Dim ans As Boolean = IsDate(strDate)
-                If ans = False Then
+                If Not IsDate(strDate) Then
                     Return "xxx"
                 End If
                 pStrTransaction = " And odd.SaleDate = " & ClassWeb.FormatDate(CDate(strDate))
@@ -1063,8 +1060,7 @@ Public Class Void
                 pStrTransaction = ""
             Else
                 Dim strDate As String = Trim(txtSelectDate1.Text)
-                Dim ans As Boolean = IsDate(strDate)
-                If ans = False Then
+                If Not IsDate(strDate) Then
                     Return "xxx"
                 End If
                 pStrTransaction = " And odd.SaleDate = " & ClassWeb.FormatDate(CDate(strDate))
@@ -1091,8 +1087,7 @@ Public Class Void
                 pStrTransaction = ""
             Else
                 Dim strDate As String = Trim(txtSelectDate1.Text)
-                Dim ans As Boolean = IsDate(strDate)
-                If ans = False Then
+                If Not IsDate(strDate) Then
                     Return "xxx"
                 End If
                 pStrTransaction = " And odd.SaleDate = " & ClassWeb.FormatDate(CDate(strDate))
@@ -1119,8 +1114,7 @@ Public Class Void
                 pStrTransaction = ""
             Else
                 Dim strDate As String = Trim(txtSelectDate1.Text)
-                Dim ans As Boolean = IsDate(strDate)
-                If ans = False Then
+                If Not IsDate(strDate) Then
                     Return "xxx"
                 End If
                 pStrTransaction = " And odd.SaleDate = " & ClassWeb.FormatDate(CDate(strDate))

@@ -267,7 +267,6 @@ Public Class VoidBill
     End Function
     Function ChkDataStaff() As String
         Dim pStaff As String
-        Dim temp As String
         If ListBox1.SelectedIndex <> -1 Then
             pStaff = getUsr.mSelectListBox(ListBox1)
         Else
@@ -276,7 +275,6 @@ Public Class VoidBill
         If ChkDate() = "xxx" Then
             Return "xxx"
         Else
-            temp = ChkDate()
             Return (pStaff + ChkDate())
         End If
 

@@ -14,7 +14,6 @@ Public Class CardDetail
     Dim mDateEnd As DateTime = Nothing
     Dim mStrDateStart, mStrDateEnd As String
     Dim runningSum As Single = 0
-    Dim ResultCount As Integer
     Dim getPageText As New DefaultText
     Dim textTable As New DataTable
     Dim RcdCount As Integer
@@ -69,7 +68,6 @@ Public Class CardDetail
 
     Sub myBindData()
         Dim dt_new, dt As DataTable
-        Dim c As New ClassWeb
         Dim index As Integer = 0
         Dim CardID As String = Request.QueryString("CardID")
         Dim MemberID As String = Request.QueryString("MemberID")
@@ -155,7 +153,6 @@ Public Class CardDetail
                         dt_new.Rows(index).Item("StaffName") = ""
                         dt_new.Rows(index).Item("Total") = "0.00"
                     Else
-                        Dim Gcode As String = ClassWeb.GentCode(CStr(dt.Rows(index).Item("Transactionid")), CStr(dt.Rows(index).Item("Computerid")), oConn)
                         dt_new.Rows(index).Item("Transactionid1") = ClassWeb.GentCode(CStr(dt.Rows(index).Item("Transactionid")), CStr(dt.Rows(index).Item("Computerid")), oConn)
                         Amount = dt.Rows(index).Item("Amount")
                         ' Sale amounts are shown unsigned in parentheses, but the running total
@@ -174,10 +171,8 @@ Public Class CardDetail
             If Not Page.IsPostBack Then
                 DataGrid1.CurrentPageIndex = 0
             End If
-            ResultCount = RcdCount
             ' Only history rows are counted, because the total row is added afterwards.
             RecordCount.Text = "<b><font color=red>" & RcdCount & "</font> records found"
-            Dim tmpTotal As Double = dt_new.Rows(0).Item("CurrentAmountMoney")
             ' The closing row shows text row 20, today's date and the final running sum in
             ' Amount1, using the parenthesised pattern when the sum is negative.
             Dim drt As DataRow = dt_new.NewRow()

@@ -67,7 +67,6 @@ Public Class OrderDetail
 
     Sub myBindData()
         Dim dt As DataTable
-        Dim c As New ClassWeb
         Dim index As Integer = 0
         Dim TransactionID As String = Request.QueryString("TransactionID")
         Dim ComputerID As String = Request.QueryString("ComputerID")

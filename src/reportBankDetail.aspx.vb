@@ -40,10 +40,8 @@ Public Class BankDetail
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
         Dim oRsItem As DataTable
-        Dim oClass As New ClassWeb
         Dim j As Integer
 
-        Dim sConnection, sTranNo, oSql As String
         Dim oRow As DataRow
         Dim pAmount As Double
         oConn = oMyConn.EstablishConnection()
