@@ -1,4 +1,4 @@
-' Jobs 25-27: member appointments (data: data/10-appointments.sql). The tests book only for members
+' Member appointments (data: data/10-appointments.sql). The tests book only for members
 ' 1001 and 1003, each under a last name of its own, and find their rows by it.
 Public Class AppointmentTests
     Private Shared Function Unique() As String

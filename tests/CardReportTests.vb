@@ -1,5 +1,5 @@
-' Jobs 17-20: the smart-card and prepaid-card lists and their top-up reports (data: data/07-cards.sql; more
-' cards in data/13-equal-rows.sql, data/15-smartcards.sql and data/24-finds.sql).
+' The smart-card and prepaid-card lists and their top-up reports (data: data/07-cards.sql; more
+' cards in data/13-equal-rows.sql, data/15-smartcards.sql and data/24-mixed-cases.sql).
 Public Class CardReportTests
     Private Shared Function Fill(page As String, ParamArray fields() As String) As Browser
         Dim b As New Browser

@@ -10,9 +10,9 @@ Public Class ConnectionTests
     ' The site's open connections to the database (user pos), less this query's own.
     Private Shared Function OpenConnections() As Integer
         Dim start As New System.Diagnostics.ProcessStartInfo("mariadb", "-h127.0.0.1 -P3307 -upos -ppos -N -e ""select count(*) - 1 from information_schema.processlist where user = 'pos'""") With {.RedirectStandardOutput = True}
-        Using count = System.Diagnostics.Process.Start(start)
-            Dim text = count.StandardOutput.ReadToEnd()
-            count.WaitForExit()
+        Using mariadb = System.Diagnostics.Process.Start(start)
+            Dim text = mariadb.StandardOutput.ReadToEnd()
+            mariadb.WaitForExit()
             Return CInt(text.Trim())
         End Using
     End Function

@@ -1,4 +1,4 @@
-' Jobs 2-7, 9, 10: receipts, card-sale items, bill detail, card histories, pay and bank details
+' Receipts, card-sale items, bill detail, card histories, pay and bank details
 ' (data: data/04-drilldown.sql; rows equal in every shown column: data/13-equal-rows.sql; history order:
 ' data/20-card-history-order.sql).
 Public Class DrillDownTests

@@ -1,5 +1,5 @@
-' Jobs 11-13: payments by pay type, card payments (detail and per-bank summary), money coupons
-' (data: data/05-payments.sql, shops 500 and 501, April 2026; data/24-finds.sql, shop 2400).
+' Payments by pay type, card payments (detail and per-bank summary), money coupons
+' (data: data/05-payments.sql, shops 500 and 501, April 2026; data/24-mixed-cases.sql, shop 2400).
 Public Class PaymentReportTests
     Private Shared Function PayType(ParamArray fields() As String) As Browser
         Dim page As New Browser
@@ -80,7 +80,7 @@ Public Class PaymentReportTests
         Assert.Contains("alert('Please select a bank, card type or date')", page.Html)
         page.Post("DropDownList4", "500", "txtSelectStart", "1/13/2026", "btnGo", "Show")
         Assert.Contains("alert('Invalid date')", page.Html)
-        ' A page change of the detail grid stops at the same alert (data/24-finds.sql: 51 payments of shop 2400).
+        ' A page change of the detail grid stops at the same alert (data/24-mixed-cases.sql: 51 payments of shop 2400).
         page.Post("DropDownList4", "2400", "txtSelectStart", "1/8/2026", "txtSelectEnd", "1/8/2026", "btnGo", "Show")
         Assert.Contains("3600-0000-2400", page.Text)
         page.Click("&gt;", "txtSelectStart", "1/13/2026")

@@ -1,4 +1,4 @@
-' Jobs 23 and 24: purchase prices (SearchOrder) and purchase documents by vendor (Vendor1)
+' Purchase prices (SearchOrder) and purchase documents by vendor (Vendor1)
 ' (data: data/09-purchasing.sql, Property.YearSetting 0; tests that set 1 put 0 back; a long list: data/16-paging.sql).
 Public Class PurchasingReportTests
     Private Shared Sub SetYearSetting(value As Integer)

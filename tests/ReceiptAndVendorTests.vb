@@ -1,5 +1,5 @@
-' Jobs 1 and 8: the sale's receipt and the vendor's details (data: data/03-receipt-vendor.sql, data/14-captions.sql,
-' data/24-finds.sql).
+' The sale's receipt and the vendor's details (data: data/03-receipt-vendor.sql, data/14-vendor-without-mobile.sql,
+' data/24-mixed-cases.sql).
 Public Class ReceiptAndVendorTests
     <Fact>
     Public Sub VendorPageShowsNameAddressProvinceAndPhones()
@@ -18,7 +18,7 @@ Public Class ReceiptAndVendorTests
         Assert.DoesNotContain("alert(", page.Html)
         Assert.Contains("Bare Linen", page.Text)
         Assert.Contains("02-555-1400", page.Text)
-        ' A vendor with no province is found all the same (data/24-finds.sql).
+        ' A vendor with no province is found all the same (data/24-mixed-cases.sql).
         page.Open("DetailVendor.aspx?VendorID=2400")
         Assert.DoesNotContain("alert(", page.Html)
         Assert.Contains("Teak Supplies", page.Text)

@@ -1,4 +1,4 @@
-' Jobs 14-16: open-price items, product sales by period, till-session report (data: data/06-sales.sql; a long
+' Open-price items, product sales by period, till-session report (data: data/06-sales.sql; a long
 ' product list: data/16-paging.sql; sessions with every discount kind: data/17-sessions.sql).
 Public Class SalesReportTests
     Private Shared Function SearchCriteriaOf(shop As String) As Browser
@@ -57,7 +57,7 @@ Public Class SalesReportTests
         page = SearchCriteriaOf("601")
         page.Post("txtSelectDate", "14/04/2026", "btnOK", "OK")
         Assert.Contains("Foot Massage 45 1.00 450.00 100.00", page.Text)
-        ' A deleted line of the bill is left out (data/24-finds.sql).
+        ' A deleted line of the bill is left out (data/24-mixed-cases.sql).
         page = SearchCriteriaOf("2400")
         page.Post("txtSelectDate", "20/08/2026", "btnOK", "OK")
         Assert.Contains("Herbal Compress 1.00 500.00 100.00", page.Text)

@@ -1,5 +1,5 @@
-' Jobs 21 and 22: voided bills (VoidBill) and voided items (Void) (data: data/08-voids.sql, shop 800;
-' data/24-finds.sql, shop 2400).
+' Voided bills (VoidBill) and voided items (Void) (data: data/08-voids.sql, shop 800;
+' data/24-mixed-cases.sql, shop 2400).
 Public Class VoidReportTests
     Private Shared Function VoidBill(mode As String) As Browser
         Dim page As New Browser
@@ -63,7 +63,7 @@ Public Class VoidReportTests
 
     <Fact>
     Public Sub VoidBillByStaffGoesOnPastAStaffWithNoBillsToShow()
-        ' data/24-finds.sql: staff 2460 voided a bill whose items name no voiding staff; staff 2461 voided one.
+        ' data/24-mixed-cases.sql: staff 2460 voided a bill whose items name no voiding staff; staff 2461 voided one.
         Dim page As New Browser
         page.Open("VoidBill.aspx")
         page.PostBack("RadioButton2", "DropDownList1", "2400", "ModeGroup", "RadioButton2")
@@ -128,7 +128,7 @@ Public Class VoidReportTests
 
     <Fact>
     Public Sub VoidLeavesOutDeletedLinesInEveryView()
-        ' data/24-finds.sql: on 20 August one voided Herbal Steam, and one more that is deleted.
+        ' data/24-mixed-cases.sql: on 20 August one voided Herbal Steam, and one more that is deleted.
         For Each view In {"RadioButton3", "RadioButton4", "RadioButton5"}
             Dim page As New Browser
             page.Open("Void.aspx")

@@ -1,5 +1,5 @@
 -- Test data shared by every page: pay types, the sales receipt's document type, provinces.
--- Each other file holds one issue's data, with IDs in its own range (file NN: NN00 to NN99) and
+-- Each other file holds the data of one group of tests, with IDs in its own range (file NN: NN00 to NN99) and
 -- starts by deleting that range, so that it can be loaded again into a running database.
 DELETE FROM PayType; DELETE FROM DocumentType WHERE DocumentTypeID IN (1, 2, 8); DELETE FROM Provinces;
 INSERT INTO PayType (TypeID, PayType) VALUES

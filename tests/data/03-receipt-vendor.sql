@@ -1,4 +1,4 @@
--- Issue 3 (jobs 1 and 8): one vendor, one sale with two items, two payments and a member discount.
+-- Receipt and vendor pages: one vendor, one sale with two items, two payments and a member discount.
 DELETE FROM Vendors WHERE VendorID BETWEEN 300 AND 399;
 DELETE FROM Products WHERE ProductID BETWEEN 300 AND 399;
 DELETE FROM OrderTransaction WHERE TransactionID BETWEEN 300 AND 399;

@@ -1,4 +1,4 @@
--- Issue 4 (jobs 2-7, 9, 10): two shops, sales paid in cash, by credit card, smart card and prepaid card, and
+-- Drill-down pages: two shops, sales paid in cash, by credit card, smart card and prepaid card, and
 -- one member and one non-member card of each kind with their histories.
 DELETE FROM ProductLevel WHERE ProductLevelID BETWEEN 400 AND 499;
 DELETE FROM Products WHERE ProductID BETWEEN 400 AND 499;

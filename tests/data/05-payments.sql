@@ -1,4 +1,4 @@
--- Issue 5 (jobs 11-13: PayType, CreditCard, MoneyCoupon): two shops, card/smart/prepaid/cash/coupon payments
+-- PayType, CreditCard, MoneyCoupon: two shops, card/smart/prepaid/cash/coupon payments
 -- from 1 to 10 April 2026, two banks and two card types.
 DELETE FROM ProductLevel WHERE ProductLevelID BETWEEN 500 AND 599;
 DELETE FROM BankName WHERE BankNameID BETWEEN 500 AND 599;

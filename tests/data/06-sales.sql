@@ -1,4 +1,4 @@
--- Issue 6 (jobs 14-16): two shops; on 14/04/2026 two till sessions of shop 600 and one of shop 601;
+-- Sales reports: two shops; on 14/04/2026 two till sessions of shop 600 and one of shop 601;
 -- products in two groups/three departments of shop 600, discounts, a service charge, opening floats;
 -- open-price items (ProductID 0) on three dates.
 DELETE FROM ProductLevel WHERE ProductLevelID BETWEEN 600 AND 699;

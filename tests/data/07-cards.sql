@@ -1,4 +1,4 @@
--- Issue 7 (jobs 17-20): two shops, two members, smart and prepaid cards (member and non-member), top-ups,
+-- Card reports: two shops, two members, smart and prepaid cards (member and non-member), top-ups,
 -- deductions and sale deductions in and out of March 2026.
 DELETE FROM ProductLevel WHERE ProductLevelID BETWEEN 700 AND 799;
 DELETE FROM Members WHERE MemberID BETWEEN 700 AND 799;

@@ -1,4 +1,4 @@
--- Issue 8 (jobs 21-22, VoidBill and Void): shop 800, two staff, four voided bills on 10 and 11 March 2026
+-- VoidBill and Void: shop 800, two staff, four voided bills on 10 and 11 March 2026
 -- (receipts RC032026/0801-0804): two whole bills voided (status 5, 8), one paid bill with two voided items,
 -- one more voided bill; void (3) and void-not-produced (4) items in groups Massage and Facial, open-price items too.
 DELETE FROM ProductLevel WHERE ProductLevelID BETWEEN 800 AND 899;

@@ -1,4 +1,4 @@
--- Issue 9 (jobs 23-24, SearchOrder and Vendor1): two vendor groups, three vendors, two stock levels, materials in
+-- SearchOrder and Vendor1: two vendor groups, three vendors, two stock levels, materials in
 -- three departments of two groups, purchase orders (type 1) and goods receipts (type 2) referring to them.
 -- Property (YearSetting) has one row, owned by this file: 0 = Gregorian years (tests that set 1 put 0 back).
 DELETE FROM VendorGroup WHERE VendorGroupID BETWEEN 900 AND 999;

@@ -1,4 +1,4 @@
--- Issue 10 (jobs 25-27): members 1001-1003 and two pending, commented appointments of member 1002
+-- Member appointments: members 1001-1003 and two pending, commented appointments of member 1002
 -- (inserted in January and March 2026, for the insert-date range). Rows the tests add through the
 -- pages belong to members 1001-1003 and take the next AppointmentID/CommentID (1002, 1003, ...).
 DELETE FROM MemberComment WHERE CommentID BETWEEN 1000 AND 1099 OR AppointmentID BETWEEN 1000 AND 1099;

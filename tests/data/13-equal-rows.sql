@@ -1,4 +1,4 @@
--- Issue 13: rows that are equal in every column a page selects. Shop 1300; sale 1300 (RC062026/1300) has two equal
+-- Rows that are equal in every column a page selects. Shop 1300; sale 1300 (RC062026/1300) has two equal
 -- lines paid by two equal card payments; 1301 (smart card) and 1302 (prepaid card) each have two equal lines; the
 -- no-member cards 1300 of each kind have two equal top-ups on one day by one staff.
 DELETE FROM ProductLevel WHERE ProductLevelID BETWEEN 1300 AND 1399;

@@ -1,4 +1,4 @@
--- Issue 15: eight more member smart cards (so that "Show all" runs to a second page), a deleted one, and a
+-- Eight more member smart cards (so that "Show all" runs to a second page), a deleted one, and a
 -- prepaid card stored with MemberID 0.
 DELETE FROM Members WHERE MemberID BETWEEN 1500 AND 1599;
 DELETE FROM SmartCardInfo WHERE CardID BETWEEN 1500 AND 1599;

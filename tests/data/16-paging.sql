@@ -1,4 +1,4 @@
--- Issue 16: lists longer than a grid page. 55 goods receipts of one vendor (materials 'Paging towel 00' to '54',
+-- Lists longer than a grid page. 55 goods receipts of one vendor (materials 'Paging towel 00' to '54',
 -- one a day from 1 July 2026) for SearchOrder; one sale of shop 1600 on 1 July 2026 with twelve products sold
 -- 1 to 12 times for SearchCriteria.
 DELETE FROM ProductLevel WHERE ProductLevelID BETWEEN 1600 AND 1699;

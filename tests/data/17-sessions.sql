@@ -1,4 +1,4 @@
--- Issue 17: shop 1700 on 10 Aug 2026. Till A (1700) runs sessions 1701, 1702 and 1703 (nothing sold); till B (1701)
+-- Shop 1700 on 10 Aug 2026. Till A (1700) runs sessions 1701, 1702 and 1703 (nothing sold); till B (1701)
 -- also runs a session 1701. Group Body (departments Scrub and Wrap, PrintDeptForSession 1) and group Retail (Oils);
 -- every discount kind on lines of several departments, service charges on two bills, cash and card payments.
 DELETE FROM ProductLevel WHERE ProductLevelID BETWEEN 1700 AND 1799;

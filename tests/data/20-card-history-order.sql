@@ -1,4 +1,4 @@
--- Issue 20: member and no-member cards of each kind whose histories are stored out of date order (across a month
+-- Member and no-member cards of each kind whose histories are stored out of date order (across a month
 -- end, so that day-of-month text order is wrong too), with two equal top-ups of a member's card on one day. Shop
 -- 2000 is left out of ProductLevel, so that no shop report lists these rows.
 DELETE FROM Members WHERE MemberID BETWEEN 2000 AND 2099;

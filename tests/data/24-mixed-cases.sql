@@ -1,4 +1,4 @@
--- Issues 24-26: shop 2400 with 51 card payments on 1 August 2026 (CreditCard's detail runs to a second page);
+-- Shop 2400 with 51 card payments on 1 August 2026 (CreditCard's detail runs to a second page);
 -- on 10 August a bill voided by staff 2460 whose items name no voiding staff, and one voided by staff 2461;
 -- on 20 August a bill with a sold and a voided line of products 2400/2401, each also once as a deleted line;
 -- a vendor with no province; two more member prepaid cards (Prepaid's "Show all" runs to a second page).
