@@ -105,9 +105,9 @@ INSERT INTO PageText (PageID, LangID, TextID, TextParamValue) VALUES
 (104,2,17,'To date');         -- SearchOrder: Label2 (txtSelectEnd)
 
 -- 105: otherfood1.aspx.vb
--- Row 4 is Label3 (shown only with the one-day date box) and the header of grid col4, which the code comment calls
---   Amount; the grid shows SaleDate1 there so that one caption fits both. Grid: col0 OtherFoodName, col1
---   ProductLevelName, col2 Amount, col3 StaffName, col4 SaleDate1, col5 Price.
+-- Row 4 is Label3 (shown only with the one-day date box) and the header of grid col4, which shows SaleDate1 so
+--   that one caption fits both. Grid: col0 OtherFoodName, col1 ProductLevelName, col2 Amount, col3 StaffName,
+--   col4 SaleDate1, col5 Price.
 INSERT INTO PageText (PageID, LangID, TextID, TextParamValue) VALUES
 (105,2,0,'OK'),               -- btnOK
 (105,2,1,'Clear'),            -- btnCancel

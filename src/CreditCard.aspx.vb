@@ -61,7 +61,7 @@ Public Class CreditCard
 #End Region
     ''' <summary>
     ''' Fills the shop list. The first entry has value 999 and means no shop is chosen. myBindData
-    ''' checks for that value and stops, so no query is ever built with ShopID = 999.
+    ''' checks for that value and stops, so no query with ShopID = 999 is ever run.
     ''' </summary>
     Public Sub mBindDropDownList4()
         Dim i As Integer

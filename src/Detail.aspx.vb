@@ -66,7 +66,7 @@ Public Class Detail
 
         Label2.Text = textTable.Rows(4)("TextParamValue") & " : " & GentCode(Request.QueryString("TransactionID"), Request.QueryString("ComputerID"), oConn)
         DataGrid1.Columns(0).HeaderText = textTable.Rows(23)("TextParamValue") 'Menu Item
-        DataGrid1.Columns(1).HeaderText = textTable.Rows(24)("TextParamValue") ' Discount Name
+        DataGrid1.Columns(1).HeaderText = textTable.Rows(24)("TextParamValue") 'Qty
         DataGrid1.Columns(2).HeaderText = textTable.Rows(20)("TextParamValue") 'Regular Price
         DataGrid1.Columns(3).HeaderText = textTable.Rows(21)("TextParamValue") ' Discount
         DataGrid1.Columns(4).HeaderText = textTable.Rows(22)("TextParamValue") 'Nett Price

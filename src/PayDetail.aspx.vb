@@ -37,7 +37,7 @@ Public Class PayDetail
 
 #End Region
     Sub DisplayAlert(ByVal message As String)
-        ' Params to post back: random guid (to produce a different page each time so javascript alerts aren't filtered out by refresh filtering
+        ' A new Guid key on each call, so that several alerts are not dropped as duplicates.
         RegisterClientScriptBlock(Guid.NewGuid().ToString(), "<script language=""JavaScript"">" & GetAlertScript(message) & "</script>")
     End Sub
 
@@ -54,8 +54,8 @@ Public Class PayDetail
         End If
         oConn = oMyConn.EstablishConnection()
         textTable = getPageText.GetText(114, Session("LangID"), oConn)
-        DataGrid1.Columns(0).HeaderText = textTable.Rows(4)("TextParamValue") ' ProductLevelName
-        DataGrid1.Columns(1).HeaderText = textTable.Rows(14)("TextParamValue") 'transaction
+        DataGrid1.Columns(0).HeaderText = textTable.Rows(4)("TextParamValue") 'date
+        DataGrid1.Columns(1).HeaderText = textTable.Rows(14)("TextParamValue") 'receipt no
         DataGrid1.Columns(2).HeaderText = textTable.Rows(16)("TextParamValue") 'total
         mBindData()
     End Sub

@@ -414,7 +414,7 @@ Public Class VoidBill
 
             Next
             dr = dt2.NewRow
-            dr("ReceiptNo") = "<font color='#FF0000'>Summary</font>" 'Show Header Of Tmp
+            dr("ReceiptNo") = "<font color='#FF0000'>Summary</font>" 'Summary row
             dr("TotalPrice") = Format(tmpPrice, "##,##0.00")
             dr("DiscountPrice") = Format(DiscountPrice, "##,##0.00")
             dr("SalePrice") = Format(SalePrice, "##,##0.00")
@@ -514,7 +514,7 @@ Public Class VoidBill
                             dt2.Rows.Add(dr)
                         Next
                         dr = dt2.NewRow
-                        dr("ReceiptNo") = "<font color='#FF0000'>Summary</font>" 'Show Header Of Tmp
+                        dr("ReceiptNo") = "<font color='#FF0000'>Summary</font>" 'Summary row
                         dr("TotalPrice") = Format(tmpPrice, "##,##0.00")
                         dr("DiscountPrice") = Format(DiscountPrice, "##,##0.00")
                         dr("SalePrice") = Format(SalePrice, "##,##0.00")
@@ -567,7 +567,7 @@ Public Class VoidBill
                                 dt2.Rows.Add(dr)
                             Next
                             dr = dt2.NewRow
-                            dr("ReceiptNo") = "<font color='#FF0000'>Summary</font>" 'Show Header Of Tmp
+                            dr("ReceiptNo") = "<font color='#FF0000'>Summary</font>" 'Summary row
                             dr("TotalPrice") = Format(tmpPrice, "##,##0.00")
                             dr("DiscountPrice") = Format(DiscountPrice, "##,##0.00")
                             dr("SalePrice") = Format(SalePrice, "##,##0.00")

@@ -135,7 +135,7 @@ Public Class OrderDetail
     ''' The table is not kept between requests, so each page change queries the database again.
     ''' </summary>
     Public Sub pageDataGrid(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridPageChangedEventArgs)
-        '    ' Set CurrentPageIndex to the page the user clicked.
+        ' Set CurrentPageIndex to the page the user clicked.
         DataGrid1.CurrentPageIndex = e.NewPageIndex
         ' Rebind the data.
         myBindData()

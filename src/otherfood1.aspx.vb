@@ -51,7 +51,7 @@ Public Class OtherFood1
 
 #End Region
     Sub DisplayAlert(ByVal message As String)
-        ' Params to post back: random guid (to produce a different page each time so javascript alerts aren't filtered out by refresh filtering
+        ' A new Guid key on each call, so that several alerts are not dropped as duplicates.
         RegisterClientScriptBlock(Guid.NewGuid().ToString(), "<script language=""JavaScript"">" & GetAlertScript(message) & "</script>")
     End Sub
 
@@ -68,9 +68,9 @@ Public Class OtherFood1
         RadioButton2.Text = textTable.Rows(12)("TextParamValue")
         DataGrid1.Columns(0).HeaderText = textTable.Rows(2)("TextParamValue")   'OtherFood
         DataGrid1.Columns(1).HeaderText = textTable.Rows(7)("TextParamValue") 'Place
-        DataGrid1.Columns(2).HeaderText = textTable.Rows(8)("TextParamValue") 'Product
-        DataGrid1.Columns(3).HeaderText = textTable.Rows(9)("TextParamValue") 'Option
-        DataGrid1.Columns(4).HeaderText = textTable.Rows(4)("TextParamValue") 'Amount
+        DataGrid1.Columns(2).HeaderText = textTable.Rows(8)("TextParamValue") 'Qty
+        DataGrid1.Columns(3).HeaderText = textTable.Rows(9)("TextParamValue") 'Staff
+        DataGrid1.Columns(4).HeaderText = textTable.Rows(4)("TextParamValue") 'Date
         DataGrid1.Columns(5).HeaderText = textTable.Rows(10)("TextParamValue") 'Price
         Label1.Text = textTable.Rows(2)("TextParamValue")
         Label2.Text = textTable.Rows(3)("TextParamValue")
