@@ -90,9 +90,9 @@ Public Class PayType
         RadioButton5.Text = textTable.Rows(7).Item("TextParamValue")
         RadioButton6.Text = textTable.Rows(8).Item("TextParamValue")
 
-        DataGrid1.Columns(0).headertext = textTable.Rows(2).Item("TextParamValue")
-        DataGrid1.Columns(1).headertext = textTable.Rows(12).Item("TextParamValue")
-        DataGrid1.Columns(2).headertext = textTable.Rows(13).Item("TextParamValue")
+        DataGrid1.Columns(0).HeaderText = textTable.Rows(2).Item("TextParamValue")
+        DataGrid1.Columns(1).HeaderText = textTable.Rows(12).Item("TextParamValue")
+        DataGrid1.Columns(2).HeaderText = textTable.Rows(13).Item("TextParamValue")
 
         ' The list box is filled only on first load, so the shops picked by the user survive a
         ' postback.
@@ -174,8 +174,7 @@ Public Class PayType
                 Exit Sub
             End If
 
-            ' Loops with the class field i, not a local variable.
-            For Me.i = 0 To dt.Rows.Count - 1
+            For i = 0 To dt.Rows.Count - 1
                 ' PayType is replaced with a pop-up link to PayDetail.aspx for this shop and pay
                 ' type. The link opens at 470 by 400 here and at 450 by 500 in the other three
                 ' methods.
@@ -231,7 +230,7 @@ Public Class PayType
                 Exit Sub
             End If
 
-            For Me.i = 0 To dt.Rows.Count - 1
+            For i = 0 To dt.Rows.Count - 1
                 dt.Rows(i).Item("PayType") = getUsr.getAHrefPopUp(dt.Rows(i).Item("PayType"), "PayDetail.aspx?ProductLevelID=" & dt.Rows(i).Item("ProductLevelID") & "&PayTypeID=" & dt.Rows(i).Item("PayTypeID"), 450, 500)
                 myAmount += dt.Rows(i).Item("Amount")
             Next
@@ -277,7 +276,7 @@ Public Class PayType
                 Exit Sub
             End If
 
-            For Me.i = 0 To dt.Rows.Count - 1
+            For i = 0 To dt.Rows.Count - 1
                 dt.Rows(i).Item("PayType") = getUsr.getAHrefPopUp(dt.Rows(i).Item("PayType"), "PayDetail.aspx?ProductLevelID=" & dt.Rows(i).Item("ProductLevelID") & "&PayTypeID=" & dt.Rows(i).Item("PayTypeID"), 450, 500)
                 myAmount += dt.Rows(i).Item("Amount")
             Next
@@ -323,7 +322,7 @@ Public Class PayType
                 Exit Sub
             End If
 
-            For Me.i = 0 To dt.Rows.Count - 1
+            For i = 0 To dt.Rows.Count - 1
                 dt.Rows(i).Item("PayType") = getUsr.getAHrefPopUp(dt.Rows(i).Item("PayType"), "PayDetail.aspx?ProductLevelID=" & dt.Rows(i).Item("ProductLevelID") & "&PayTypeID=" & dt.Rows(i).Item("PayTypeID"), 450, 500)
                 myAmount += dt.Rows(i).Item("Amount")
             Next

@@ -117,8 +117,8 @@ Public Class Vendor1
 
             DropDownList1.Items.Add("All")
             dt = ClassWeb.ListDataMember(pStrSQL, oConn)
-            For I = 0 To dt.Rows.Count - 1
-                DropDownList1.Items.Add(dt.Rows(I)("VendorGroupName"))
+            For i = 0 To dt.Rows.Count - 1
+                DropDownList1.Items.Add(dt.Rows(i)("VendorGroupName"))
             Next
         Catch ex As Exception
             DisplayAlert(ex.Message)

@@ -40,7 +40,7 @@ Namespace SYNClass
             Dim table As DataTable = Fill(cmd)
             If table.Rows.Count = 0 Then Return ""
             Dim row As DataRow = table.Rows(0)
-            Return GetReceiptHeader(Convert.ToString(row("DocumentTypeHeader")), row("ReceiptYear"), row("ReceiptMonth"), row("ReceiptID"))
+            Return GetReceiptHeader(row("DocumentTypeHeader"), row("ReceiptYear"), row("ReceiptMonth"), row("ReceiptID"))
         End Function
 
         Public Shared Function GetReceiptHeader(ByVal header As Object, ByVal year As Object, ByVal month As Object, ByVal number As Object) As String
